@@ -1,0 +1,55 @@
+Partial Class Erweiterte_Diagnose_Form
+    Inherits System.Windows.Forms.Form
+
+    Friend WithEvents MSComm1 As System.IO.Ports.SerialPort
+    Friend WithEvents Button_read_Time_Log As System.Windows.Forms.Button
+    Friend WithEvents Time_Log_Tick As System.Windows.Forms.Timer
+    Friend WithEvents Button_clear_Time_Log As System.Windows.Forms.Button
+    Friend WithEvents Button_change_Settings As System.Windows.Forms.Button
+    Friend WithEvents DataGrid_Event_Log As System.Windows.Forms.DataGridView
+    Friend WithEvents Button_clear_Event_log As System.Windows.Forms.Button
+    Friend WithEvents Button_read_Event_Log As System.Windows.Forms.Button
+    Friend WithEvents GroupBox_read_Log As System.Windows.Forms.GroupBox
+    Friend WithEvents Label_read_Log As System.Windows.Forms.Label
+    Friend WithEvents Button_cancel_Log As System.Windows.Forms.Button
+    Friend WithEvents ProgressBar_read_Log As System.Windows.Forms.ProgressBar
+    Friend WithEvents Time_Log_PictureBox As System.Windows.Forms.PictureBox
+    Friend WithEvents Histogramm_PictureBox As System.Windows.Forms.PictureBox
+    Friend WithEvents Button_read_Histogramm As System.Windows.Forms.Button
+    Friend WithEvents Label_Time_Log_Memory As System.Windows.Forms.Label
+    Friend WithEvents ProgressBar_Time_Log_Memory As System.Windows.Forms.ProgressBar
+    Friend WithEvents ProgressBar_Event_Log_Memory As System.Windows.Forms.ProgressBar
+    Friend WithEvents Label_Event_Log_Memory As System.Windows.Forms.Label
+    Friend WithEvents Button_init_Memory As System.Windows.Forms.Button
+    Friend WithEvents Button_export_Log As System.Windows.Forms.Button
+    Friend WithEvents Button_import_Log As System.Windows.Forms.Button
+    Friend WithEvents Counter_PictureBox As System.Windows.Forms.PictureBox
+    Friend WithEvents Button_clear_Histogramm As System.Windows.Forms.Button
+    Friend WithEvents Button_read_entire As System.Windows.Forms.Button
+    Friend WithEvents GroupBox_Histogramm As System.Windows.Forms.GroupBox
+    Friend WithEvents GroupBox_Time_Log As System.Windows.Forms.GroupBox
+    Friend WithEvents GroupBox_Event_Log As System.Windows.Forms.GroupBox
+    Friend WithEvents ComboBox_Zoom As System.Windows.Forms.ComboBox
+    Friend WithEvents ComboBox_Sample_Rate As System.Windows.Forms.ComboBox
+    Friend WithEvents Label_Time_Log_Zoom As System.Windows.Forms.Label
+    Friend WithEvents Label_Sample_Rate As System.Windows.Forms.Label
+    Friend WithEvents Label_Threshold As System.Windows.Forms.Label
+    Friend WithEvents ComboBox_Threshold As System.Windows.Forms.ComboBox
+    Friend WithEvents CheckedListBox_View As System.Windows.Forms.CheckedListBox
+    Friend WithEvents CheckBox_View As System.Windows.Forms.CheckBox
+    Friend WithEvents Timer_View As System.Windows.Forms.Timer
+    Friend WithEvents Button_Print As System.Windows.Forms.Button
+    Friend WithEvents Logo_PictureBox As System.Windows.Forms.PictureBox
+    Friend WithEvents Timer_Delay As System.Windows.Forms.Timer
+    Friend WithEvents Button_export_csv As System.Windows.Forms.Button
+    Friend WithEvents Timer_Com As System.Windows.Forms.Timer
+    Friend WithEvents PictureBox_Schloss_0 As System.Windows.Forms.PictureBox
+    Friend WithEvents PictureBox_Schloss_1 As System.Windows.Forms.PictureBox
+    Friend WithEvents GroupBox_Password As System.Windows.Forms.GroupBox
+    Friend WithEvents TextBox_Password As System.Windows.Forms.TextBox
+    Friend WithEvents Button_ok_Pas As System.Windows.Forms.Button
+    Friend WithEvents Button_cancel_Pas As System.Windows.Forms.Button
+    Friend WithEvents Button_Debug As System.Windows.Forms.Button
+    Friend WithEvents Timer_FPS As System.Windows.Forms.Timer
+    Friend WithEvents Timer_Progressbar As System.Windows.Forms.Timer
+End Class
