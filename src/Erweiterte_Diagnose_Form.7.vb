@@ -543,7 +543,7 @@ Partial Public Class Erweiterte_Diagnose_Form
     Sub ClearRS232ReceiveBuffer()
         Dim i As Integer
         Dim Empfangsstring As String
-        If MSComm1.IsOpen Then
+        If MSComm1.IsOpen AndAlso MSComm1.BytesToRead > 0 Then
             Empfangsstring = MSComm1.ReadExisting()
         End If
     End Sub

@@ -77,7 +77,6 @@ Partial Class Erweiterte_Diagnose_Form
         'MSComm1
         '
         Me.MSComm1.BaudRate = 4800
-        Me.MSComm1.ParityReplace = CType(64, Byte)
         Me.MSComm1.PortName = "COM4"
         '
         'Button_read_Time_Log

@@ -20,9 +20,11 @@ Partial Public Class Erweiterte_Diagnose_Form
     Public Com_Port As String = "COM1"
 
     ''' <summary>
-    ''' Returns the handle of the active window attached to the calling thread's message queue.
+    ''' Returns the handle of this program's active window, or zero when none of its windows is active.
     ''' </summary>
-    Private Declare Function GetActiveWindow Lib "user32" () As IntPtr
+    Private Function GetActiveWindow() As IntPtr
+        Return If(ActiveForm Is Nothing, IntPtr.Zero, ActiveForm.Handle)
+    End Function
     Private Language As Byte = 1
     Private Read_Box_Name(2) As String
 

@@ -1,0 +1,134 @@
+Imports System.IO
+Imports System.Reflection
+Imports System.Runtime.ExceptionServices
+Imports System.Threading
+Imports Microsoft.Win32
+Imports RalreRix
+
+''' <summary>
+''' Runs the program's windows on one UI thread, as the program does (its default instances belong to the
+''' thread that made them), reaches its private members and answers its dialogs.
+''' </summary>
+Friend Module Harness
+    Private Invoker As Control
+    Friend ReadOnly Top As String = Find_Top()
+
+    Private Function Find_Top() As String
+        Dim dir As String = AppDomain.CurrentDomain.BaseDirectory
+        Do Until Directory.Exists(Path.Combine(dir, "stubs"))
+            dir = Path.GetDirectoryName(dir.TrimEnd("/"c))
+        Loop
+        Return dir
+    End Function
+
+    ''' <summary>Runs the action on the UI thread and passes on what it throws.</summary>
+    Sub OnUI(action As Action)
+        If Invoker Is Nothing Then
+            Dim ready As New ManualResetEvent(False)
+            Dim ui As New Thread(Sub()
+                                     Invoker = New Control()
+                                     Invoker.CreateControl()
+                                     ready.Set()
+                                     Application.Run()
+                                 End Sub)
+            ui.SetApartmentState(ApartmentState.STA)
+            ui.IsBackground = True
+            ui.Start()
+            ready.WaitOne()
+        End If
+        Dim failure As Exception = Nothing
+        Invoker.Invoke(New MethodInvoker(Sub()
+                                             Try
+                                                 action()
+                                             Catch ex As Exception
+                                                 failure = ex
+                                             End Try
+                                         End Sub))
+        If failure IsNot Nothing Then ExceptionDispatchInfo.Capture(failure).Throw()
+    End Sub
+
+    ''' <summary>Writes the registry key that read_PSCS_Registry reads.</summary>
+    Sub Set_Key(port As String, language As Integer)
+        Using key As RegistryKey = Registry.CurrentUser.CreateSubKey("Software\CyvaTor GmbH\PSCS\3.x")
+            key.SetValue("COMPORT", port)
+            key.SetValue("Language", language)
+        End Using
+    End Sub
+
+    ''' <summary>Makes and shows a new main window as My.Application does (on the UI thread).</summary>
+    Function New_Form(port As String, Optional language As Integer = 2) As Erweiterte_Diagnose_Form
+        Set_Key(port, language)
+        RalreRix.My.MyProject.Forms.Erweiterte_Diagnose_Form = Nothing
+        Dim form As Erweiterte_Diagnose_Form = RalreRix.My.MyProject.Forms.Erweiterte_Diagnose_Form
+        form.Show()
+        Application.DoEvents()
+        Return form
+    End Function
+
+    Function Get_(target As Object, name As String) As Object
+        Return target.GetType().GetField(name, BindingFlags.Instance Or BindingFlags.NonPublic Or BindingFlags.Public).GetValue(target)
+    End Function
+
+    Sub Set_(target As Object, name As String, value As Object)
+        target.GetType().GetField(name, BindingFlags.Instance Or BindingFlags.NonPublic Or BindingFlags.Public).SetValue(target, value)
+    End Sub
+
+    Function Call_(target As Object, name As String, ParamArray args() As Object) As Object
+        Try
+            Return target.GetType().GetMethod(name, BindingFlags.Instance Or BindingFlags.NonPublic Or BindingFlags.Public).Invoke(target, args)
+        Catch ex As TargetInvocationException
+            ExceptionDispatchInfo.Capture(ex.InnerException).Throw()
+            Return Nothing
+        End Try
+    End Function
+
+    ''' <summary>
+    ''' Runs the action while answering the dialogs it opens, in turn: a button text for a message box ("OK",
+    ''' "Cancel"), a file name for a file dialog, "OK" for the printer dialog; a print preview is kept in
+    ''' Preview and closed. Returns the texts of the message boxes shown.
+    ''' </summary>
+    Function Answering(answers() As String, action As Action) As List(Of String)
+        Dim shown As New List(Of String)
+        Dim queue As New Queue(Of String)(answers)
+        Dim handled As New HashSet(Of Form)
+        Dim timer As New System.Windows.Forms.Timer With {.Interval = 50}
+        AddHandler timer.Tick,
+            Sub()
+                For Each dialog As Form In Application.OpenForms.Cast(Of Form)().ToList()
+                    If Not dialog.Visible OrElse handled.Contains(dialog) Then Continue For
+                    Select Case dialog.GetType().Name
+                        Case "MessageBoxForm"
+                            handled.Add(dialog)
+                            shown.Add(Get_(dialog, "msgbox_text"))
+                            Dim answer As String = queue.Dequeue()
+                            For Each button As Button In Get_(dialog, "buttons")
+                                If button IsNot Nothing AndAlso button.Text = answer Then button.PerformClick()
+                            Next
+                        Case "DialogForm"
+                            handled.Add(dialog)
+                            Dim owner As Object = Get_(dialog, "owner")
+                            If TypeOf owner Is FileDialog Then
+                                Get_(owner, "fileNameComboBox").Text = queue.Dequeue()
+                                Get_(owner, "openSaveButton").PerformClick()
+                            Else
+                                queue.Dequeue()
+                                Get_(owner, "accept_button").PerformClick()
+                            End If
+                        Case "PrintPreviewDialog"
+                            handled.Add(dialog)
+                            Preview = dialog
+                            dialog.Close()
+                    End Select
+                Next
+            End Sub
+        timer.Start()
+        Try
+            action()
+        Finally
+            timer.Dispose()
+        End Try
+        Return shown
+    End Function
+
+    Friend Preview As Form
+End Module
