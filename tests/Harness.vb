@@ -5,6 +5,8 @@ Imports System.Threading
 Imports Microsoft.Win32
 Imports RalreRix
 
+<Assembly: CollectionBehavior(DisableTestParallelization:=True)>
+
 ''' <summary>
 ''' Runs the program's windows on one UI thread, as the program does (its default instances belong to the
 ''' thread that made them), reaches its private members and answers its dialogs.
@@ -132,3 +134,26 @@ Friend Module Harness
 
     Friend Preview As Form
 End Module
+
+''' <summary>The actuator stand-in behind a pseudo-terminal, on its own copy of the data file.</summary>
+Friend Class Actuator
+    Implements IDisposable
+    Friend ReadOnly Folder As String = Path.Combine(Path.GetTempPath(), Path.GetRandomFileName())
+    Friend ReadOnly Port As String = Path.Combine(Folder, "COM1")
+    Friend ReadOnly Data As String = Path.Combine(Folder, "actuator.dat")
+    Private ReadOnly Socat As Process
+
+    Sub New()
+        Directory.CreateDirectory(Folder)
+        File.Copy(Path.Combine(Top, "stubs", "actuator.dat"), Data)
+        Socat = Process.Start("socat", "PTY,link=" & Port & ",raw,echo=0 ""EXEC:dotnet " & Top & "/stubs/actuator/bin/Release/net10.0/Actuator.dll " & Data & """")
+        Do Until File.Exists(Port)
+            Thread.Sleep(20)
+        Loop
+    End Sub
+
+    Sub Dispose() Implements IDisposable.Dispose
+        Socat.Kill()
+        Socat.WaitForExit()
+    End Sub
+End Class
