@@ -67,6 +67,24 @@ Friend Module Harness
         Return form
     End Function
 
+    ''' <summary>Starts the actuator stand-in, makes the main window on its port and enters the password.</summary>
+    Sub With_Device(password As String, test As Action(Of Erweiterte_Diagnose_Form, Actuator), ParamArray lines() As String)
+        Using device As New Actuator(lines)
+            OnUI(Sub()
+                     Dim form As Erweiterte_Diagnose_Form = New_Form(device.Port)
+                     Log_In(form, password)
+                     test(form, device)
+                 End Sub)
+        End Using
+    End Sub
+
+    ''' <summary>Clicks the lock icon, types the password and clicks OK.</summary>
+    Sub Log_In(form As Erweiterte_Diagnose_Form, password As String)
+        Call_(form.PictureBox_Schloss_0, "OnClick", EventArgs.Empty)
+        form.TextBox_Password.Text = password
+        form.Button_ok_Pas.PerformClick()
+    End Sub
+
     Function Get_(target As Object, name As String) As Object
         Return target.GetType().GetField(name, BindingFlags.Instance Or BindingFlags.NonPublic Or BindingFlags.Public).GetValue(target)
     End Function
@@ -143,9 +161,11 @@ Friend Class Actuator
     Friend ReadOnly Data As String = Path.Combine(Folder, "actuator.dat")
     Private ReadOnly Socat As Process
 
-    Sub New()
+    ''' <summary>Lines given here are added to the data file and take the place of earlier ones.</summary>
+    Sub New(ParamArray lines() As String)
         Directory.CreateDirectory(Folder)
         File.Copy(Path.Combine(Top, "stubs", "actuator.dat"), Data)
+        File.AppendAllLines(Data, lines)
         Socat = Process.Start("socat", "PTY,link=" & Port & ",raw,echo=0 ""EXEC:dotnet " & Top & "/stubs/actuator/bin/Release/net10.0/Actuator.dll " & Data & """")
         Do Until File.Exists(Port)
             Thread.Sleep(20)
