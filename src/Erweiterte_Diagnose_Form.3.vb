@@ -498,25 +498,6 @@ DB_Err_0:
 
         If OpenFileDialog_Log.ShowDialog() = DialogResult.OK Then
 
-            '---------------------------------------
-            ' clear all arrays
-            '
-            'Error codes
-            For i = 0 To 31
-                Error_Codes_Count(i) = 0
-            Next i
-            Error_Count_Total = 0
-
-            'Time-Log data
-            ReDimInt(Time_Log_Array, 0, 10)
-
-            'Event-Log data
-            DataGrid_Event_Log.Rows.Clear()
-            ReDimLong(Event_Log_Array, 0, 2)
-            ReDimInt(Event_Log_Extension_Array, 0, 4)
-            Event_Log_Array_Size = 0
-            '---------------------------------------
-
             ' Open the file
             Dim fs As New IO.FileStream(OpenFileDialog_Log.FileName, IO.FileMode.Open)
 
@@ -540,6 +521,25 @@ DB_Err_0:
             ' A file with a different tag or version is skipped without a message and the current
             ' data is kept.
             If LogFileFilter(0) = "QuavoLio" And LogFileFilter(1) = Log_Version Then
+
+                '---------------------------------------
+                ' clear all arrays
+                '
+                'Error codes
+                For i = 0 To 31
+                    Error_Codes_Count(i) = 0
+                Next i
+                Error_Count_Total = 0
+
+                'Time-Log data
+                ReDimInt(Time_Log_Array, 0, 10)
+
+                'Event-Log data
+                DataGrid_Event_Log.Rows.Clear()
+                ReDimLong(Event_Log_Array, 0, 2)
+                ReDimInt(Event_Log_Extension_Array, 0, 4)
+                Event_Log_Array_Size = 0
+                '---------------------------------------
 
                 Log_SnFw_Str = LogFileFilter(2)
                 Log_Time_Str = LogFileFilter(3)
@@ -594,7 +594,7 @@ DB_Err_0:
                 For i = 0 To Event_Log_compressed_Size - 1
                     Event_Log_compressed_Array(i) = CUInt(Read_bin(fs))
                 Next i
-                Event_Log_decompress(Event_Log_compressed_Size - 1)
+                Event_Log_decompress(Event_Log_compressed_Size)
 
                 ' read end bytes
                 Log_File_Extension_Byte1 = CByte(fs.ReadByte())

@@ -85,12 +85,21 @@ Friend Module Harness
         form.Button_ok_Pas.PerformClick()
     End Sub
 
+    ''' <summary>The field of that name, also where a base class declares it.</summary>
+    Private Function Field(target As Object, name As String) As FieldInfo
+        Dim type As Type = target.GetType()
+        Do While type.GetField(name, BindingFlags.Instance Or BindingFlags.NonPublic Or BindingFlags.Public) Is Nothing
+            type = type.BaseType
+        Loop
+        Return type.GetField(name, BindingFlags.Instance Or BindingFlags.NonPublic Or BindingFlags.Public)
+    End Function
+
     Function Get_(target As Object, name As String) As Object
-        Return target.GetType().GetField(name, BindingFlags.Instance Or BindingFlags.NonPublic Or BindingFlags.Public).GetValue(target)
+        Return Field(target, name).GetValue(target)
     End Function
 
     Sub Set_(target As Object, name As String, value As Object)
-        target.GetType().GetField(name, BindingFlags.Instance Or BindingFlags.NonPublic Or BindingFlags.Public).SetValue(target, value)
+        Field(target, name).SetValue(target, value)
     End Sub
 
     Function Call_(target As Object, name As String, ParamArray args() As Object) As Object
