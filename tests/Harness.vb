@@ -113,8 +113,7 @@ Friend Module Harness
 
     ''' <summary>
     ''' Runs the action while answering the dialogs it opens, in turn: a button text for a message box ("OK",
-    ''' "Cancel"), a file name for a file dialog, "OK" for the printer dialog; a print preview is kept in
-    ''' Preview and closed. Returns the texts of the message boxes shown.
+    ''' "Cancel"), a file name for a file dialog, "OK" for the printer dialog; a print preview is closed. Returns the texts of the message boxes shown.
     ''' </summary>
     Function Answering(answers() As String, action As Action) As List(Of String)
         Dim shown As New List(Of String)
@@ -145,7 +144,6 @@ Friend Module Harness
                             End If
                         Case "PrintPreviewDialog"
                             handled.Add(dialog)
-                            Preview = dialog
                             dialog.Close()
                     End Select
                 Next
@@ -159,7 +157,6 @@ Friend Module Harness
         Return shown
     End Function
 
-    Friend Preview As Form
 End Module
 
 ''' <summary>The actuator stand-in behind a pseudo-terminal, on its own copy of the data file.</summary>

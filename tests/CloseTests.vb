@@ -1,0 +1,21 @@
+Imports RalreRix
+
+Public Class CloseTests
+    <Fact>
+    Public Sub Closing_saves_separator_and_view_flags_that_the_next_start_loads()
+        With_Device("",
+                    Sub(form, device)
+                        CType(Get_(form, "CSV_Separator"), ToolStripTextBox).Text = "|"
+                        form.CheckedListBox_View.SetItemChecked(2, False)
+                        form.Close()
+                        Assert.True(form.IsDisposed)
+                        form = New_Form("COM1")
+                        Assert.Equal("|", CType(Get_(form, "CSV_Separator"), ToolStripTextBox).Text)
+                        Assert.False(form.CheckedListBox_View.GetItemChecked(2))
+                        Assert.True(form.CheckedListBox_View.GetItemChecked(3))
+                        CType(Get_(form, "CSV_Separator"), ToolStripTextBox).Text = ";"
+                        form.CheckedListBox_View.SetItemChecked(2, True)
+                        RalreRix.My.MyProject.Forms.Erweiterte_Diagnose_Form = Nothing
+                    End Sub)
+    End Sub
+End Class
