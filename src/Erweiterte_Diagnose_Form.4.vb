@@ -480,9 +480,9 @@ Error2:
         Next
 
         ' If the last word read is a run, its source word is the extra zero element of
-        ' Time_Log_compressed_Array. Those rows are dropped by shrinking to the next free index
-        ' minus the run length.
-        If decompress_last_value > 0 Then ReDimInt(Time_Log_Array, decompress_array_index - decompress_last_value, 10)
+        ' Time_Log_compressed_Array. Those rows are dropped by shrinking the upper bound to the
+        ' last row before the run.
+        If decompress_last_value > 0 Then ReDimInt(Time_Log_Array, decompress_array_index - decompress_last_value - 1, 10)
     End Sub
 
     Protected Overrides Sub OnMouseWheel(ByVal e As MouseEventArgs)

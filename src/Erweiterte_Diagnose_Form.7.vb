@@ -480,6 +480,7 @@ Partial Public Class Erweiterte_Diagnose_Form
                         Exit Function
 
                     End If
+                    TimeCnt += 1
                 End While
             Catch
             End Try

@@ -23,7 +23,8 @@ Partial Public Class Erweiterte_Diagnose_Form
     ''' Returns the handle of this program's active window, or zero when none of its windows is active.
     ''' </summary>
     Private Function GetActiveWindow() As IntPtr
-        Return If(ActiveForm Is Nothing, IntPtr.Zero, ActiveForm.Handle)
+        Dim active As Form = ActiveForm
+        Return If(active Is Nothing, IntPtr.Zero, active.Handle)
     End Function
     Private Language As Byte = 1
     Private Read_Box_Name(2) As String

@@ -8,14 +8,12 @@ Public Class CloseTests
                         CType(Get_(form, "CSV_Separator"), ToolStripTextBox).Text = "|"
                         form.CheckedListBox_View.SetItemChecked(2, False)
                         form.Close()
-                        Assert.True(form.IsDisposed)
+                        Assert.True(form.IsDisposed, "disposed")
                         form = New_Form("COM1")
                         Assert.Equal("|", CType(Get_(form, "CSV_Separator"), ToolStripTextBox).Text)
                         Assert.False(form.CheckedListBox_View.GetItemChecked(2))
-                        Assert.True(form.CheckedListBox_View.GetItemChecked(3))
-                        CType(Get_(form, "CSV_Separator"), ToolStripTextBox).Text = ";"
-                        form.CheckedListBox_View.SetItemChecked(2, True)
-                        RalreRix.My.MyProject.Forms.Erweiterte_Diagnose_Form = Nothing
+                        Assert.True(form.CheckedListBox_View.GetItemChecked(3), "item 3")
+                        RalreRix.My.MySettings.Default.Reset()
                     End Sub)
     End Sub
 End Class

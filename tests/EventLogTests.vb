@@ -43,4 +43,26 @@ Public Class EventLogTests
                         Assert.Equal(0, form.DataGrid_Event_Log.Rows.Count)
                     End Sub)
     End Sub
+
+    <Fact>
+    Public Sub Cancelled_confirmations_leave_device_and_window_unchanged()
+        With_Device("DEVELOPER_PASSWORD",
+                    Sub(form, device)
+                        Call_(form.Button_read_entire, "OnMouseDown", New MouseEventArgs(MouseButtons.Left, 1, 5, 5, 0))
+                        form.ComboBox_Sample_Rate.SelectedIndex = 5
+                        Assert.Equal({"Changing the setting will clear the Time Log"}, Answering({"Cancel"}, AddressOf form.Button_change_Settings.PerformClick))
+                        form.Button_read_Time_Log.PerformClick()
+                        Assert.Equal(1, form.ComboBox_Sample_Rate.SelectedIndex)
+                        form.ComboBox_Sample_Rate.SelectedIndex = 5
+                        Answering({"OK", "Cancel"}, AddressOf form.Button_change_Settings.PerformClick)
+                        Answering({"Cancel"}, AddressOf form.Button_clear_Event_log.PerformClick)
+                        Answering({"Cancel"}, AddressOf form.Button_init_Memory.PerformClick)
+                        Assert.Equal(8, form.DataGrid_Event_Log.Rows.Count)
+                        Call_(form.Button_read_entire, "OnMouseDown", New MouseEventArgs(MouseButtons.Left, 1, 5, 5, 0))
+                        Assert.Equal(5, form.ComboBox_Sample_Rate.SelectedIndex)
+                        Assert.Equal(79, Get_(form, "Time_Log_Array").GetLength(0))
+                        Assert.Equal(8, form.DataGrid_Event_Log.Rows.Count)
+                        Assert.Equal(3000UI, Get_(form, "Counter_Array")(1))
+                    End Sub)
+    End Sub
 End Class

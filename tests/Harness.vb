@@ -28,6 +28,8 @@ Friend Module Harness
         If Invoker Is Nothing Then
             Dim ready As New ManualResetEvent(False)
             Dim ui As New Thread(Sub()
+                                     AddHandler Application.ThreadException, AddressOf Loop_Exception
+                                     RalreRix.My.MySettings.Default.Reset()
                                      Invoker = New Control()
                                      Invoker.CreateControl()
                                      ready.Set()
@@ -46,7 +48,19 @@ Friend Module Harness
                                                  failure = ex
                                              End Try
                                          End Sub))
+        If failure Is Nothing Then failure = In_Loop
+        In_Loop = Nothing
         If failure IsNot Nothing Then ExceptionDispatchInfo.Capture(failure).Throw()
+    End Sub
+
+    Private In_Loop As Exception
+
+    ''' <summary>
+    ''' Keeps what the message loop throws for the running test, but for late events of the window manager to
+    ''' a main window that a test has already disposed.
+    ''' </summary>
+    Private Sub Loop_Exception(sender As Object, e As ThreadExceptionEventArgs)
+        If Not TypeOf e.Exception Is ObjectDisposedException AndAlso In_Loop Is Nothing Then In_Loop = e.Exception
     End Sub
 
     ''' <summary>Writes the registry key that read_PSCS_Registry reads.</summary>
@@ -113,7 +127,8 @@ Friend Module Harness
 
     ''' <summary>
     ''' Runs the action while answering the dialogs it opens, in turn: a button text for a message box ("OK",
-    ''' "Cancel"), a file name for a file dialog, "OK" for the printer dialog; a print preview is closed. Returns the texts of the message boxes shown.
+    ''' "Cancel"), a file name for a file dialog, "OK" for the printer dialog; a print preview is closed once
+    ''' it has printed. Returns the texts of the message boxes shown.
     ''' </summary>
     Function Answering(answers() As String, action As Action) As List(Of String)
         Dim shown As New List(Of String)
@@ -143,8 +158,11 @@ Friend Module Harness
                                 Get_(owner, "accept_button").PerformClick()
                             End If
                         Case "PrintPreviewDialog"
-                            handled.Add(dialog)
-                            dialog.Close()
+                            ' The preview has printed once its page list is made.
+                            If Get_(Get_(dialog, "print_preview"), "page_infos") IsNot Nothing Then
+                                handled.Add(dialog)
+                                dialog.Close()
+                            End If
                     End Select
                 Next
             End Sub
@@ -159,27 +177,40 @@ Friend Module Harness
 
 End Module
 
-''' <summary>The actuator stand-in behind a pseudo-terminal, on its own copy of the data file.</summary>
-Friend Class Actuator
+''' <summary>A pseudo-terminal whose other end runs a command, made by socat; Port is the name to open.</summary>
+Friend Class Pty
     Implements IDisposable
     Friend ReadOnly Folder As String = Path.Combine(Path.GetTempPath(), Path.GetRandomFileName())
     Friend ReadOnly Port As String = Path.Combine(Folder, "COM1")
-    Friend ReadOnly Data As String = Path.Combine(Folder, "actuator.dat")
-    Private ReadOnly Socat As Process
+    Private Socat As Process
 
-    ''' <summary>Lines given here are added to the data file and take the place of earlier ones.</summary>
-    Sub New(ParamArray lines() As String)
-        Directory.CreateDirectory(Folder)
-        File.Copy(Path.Combine(Top, "stubs", "actuator.dat"), Data)
-        File.AppendAllLines(Data, lines)
-        Socat = Process.Start("socat", "PTY,link=" & Port & ",raw,echo=0 ""EXEC:dotnet " & Top & "/stubs/actuator/bin/Release/net10.0/Actuator.dll " & Data & """")
+    Protected Sub Start(command As String)
+        Socat = Process.Start("socat", "PTY,link=" & Port & ",raw,echo=0 ""EXEC:" & command & """")
         Do Until File.Exists(Port)
             Thread.Sleep(20)
         Loop
     End Sub
 
+    Sub New(Optional command As String = Nothing)
+        Directory.CreateDirectory(Folder)
+        If command IsNot Nothing Then Start(command)
+    End Sub
+
     Sub Dispose() Implements IDisposable.Dispose
         Socat.Kill()
         Socat.WaitForExit()
+    End Sub
+End Class
+
+''' <summary>The actuator stand-in on a pseudo-terminal, with its own copy of the data file.</summary>
+Friend Class Actuator
+    Inherits Pty
+    Friend ReadOnly Data As String = Path.Combine(Folder, "actuator.dat")
+
+    ''' <summary>Lines given here are added to the data file and take the place of earlier ones.</summary>
+    Sub New(ParamArray lines() As String)
+        File.Copy(Path.Combine(Top, "stubs", "actuator.dat"), Data)
+        File.AppendAllLines(Data, lines)
+        Start("dotnet " & Top & "/stubs/actuator/bin/Release/net10.0/Actuator.dll " & Data)
     End Sub
 End Class

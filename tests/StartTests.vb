@@ -14,4 +14,34 @@ Public Class StartTests
                  Assert.Equal("Log auslesen", form.Button_read_entire.Text)
              End Sub)
     End Sub
+
+    <Fact>
+    Public Sub A_second_copy_asks_first_and_cancel_closes_it()
+        Dim other As Process = Process.Start("mono", IO.Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "RalreRix.exe"))
+        Try
+            ' The check counts processes with this program's file name, which under Mono is Mono's own.
+            Dim mine As String = Process.GetCurrentProcess().MainModule.FileName
+            Do Until Process.GetProcesses().Count(Function(p)
+                                                      Try
+                                                          Return p.MainModule.FileName = mine
+                                                      Catch
+                                                          Return False
+                                                      End Try
+                                                  End Function) > 1
+                Threading.Thread.Sleep(100)
+            Loop
+            OnUI(Sub()
+                     Dim form As Erweiterte_Diagnose_Form = Nothing
+                     Assert.Equal({"The program is already running. Would you like to open a second instance?"},
+                                  Answering({"Cancel"}, Sub() form = New_Form("COM1")))
+                     Assert.False(form.Visible)
+                     Answering({"OK"}, Sub() form = New_Form("COM1"))
+                     Assert.True(form.Visible)
+                 End Sub)
+        Finally
+            other.Kill()
+            ' Closing while the window loads saves the settings it has not loaded yet.
+            RalreRix.My.MySettings.Default.Reset()
+        End Try
+    End Sub
 End Class

@@ -24,6 +24,18 @@ Public Class TimeLogTests
     End Sub
 
     <Fact>
+    Public Sub Cancelling_the_time_log_read_says_invalid_log()
+        With_Device("SERVICE_PASSWORD",
+                    Sub(form, device)
+                        Dim cancel As New Timer With {.Interval = 10}
+                        AddHandler cancel.Tick, Sub() If form.GroupBox_read_Log.Visible Then form.Button_cancel_Log.PerformClick()
+                        cancel.Start()
+                        Assert.Equal({"Invalide Log file"}, Answering({"OK"}, AddressOf form.Button_read_Time_Log.PerformClick))
+                        cancel.Dispose()
+                    End Sub, Enumerable.Range(54, 200).Select(Function(i) "T " & i & " 0x40000000").Concat({"H 11 253"}).ToArray())
+    End Sub
+
+    <Fact>
     Public Sub Clear_time_log_empties_device_and_window()
         With_Device("DEVELOPER_PASSWORD",
                     Sub(form, device)
