@@ -9,6 +9,8 @@ Public Class CloseTests
                         form.CheckedListBox_View.SetItemChecked(2, False)
                         form.Close()
                         Assert.True(form.IsDisposed, "disposed")
+                        ' The next start reads the settings from their file.
+                        RalreRix.My.MySettings.Default.Reload()
                         form = New_Form("COM1")
                         Assert.Equal("|", CType(Get_(form, "CSV_Separator"), ToolStripTextBox).Text)
                         Assert.False(form.CheckedListBox_View.GetItemChecked(2))
