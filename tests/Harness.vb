@@ -29,6 +29,7 @@ Friend Module Harness
             Dim ready As New ManualResetEvent(False)
             Dim ui As New Thread(Sub()
                                      AddHandler Application.ThreadException, AddressOf Loop_Exception
+                                     ' The tests begin from the default settings.
                                      RalreRix.My.MySettings.Default.Reset()
                                      Invoker = New Control()
                                      Invoker.CreateControl()
