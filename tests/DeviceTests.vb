@@ -25,7 +25,7 @@ Public Class DeviceTests
         Using device As New Actuator()
             OnUI(Sub()
                      Dim form As Erweiterte_Diagnose_Form = New_Form(device.Port)
-                     Call_(form.Button_read_entire, "OnMouseDown", New MouseEventArgs(MouseButtons.Left, 1, 5, 5, 0))
+                     Read_All(form)
                      Dim counters As UInteger() = Get_(form, "Counter_Array")
                      Assert.Equal(3000UI, counters(1))
                      Assert.Equal(812UI, counters(31))

@@ -36,7 +36,7 @@ Public Class EventLogTests
     Public Sub Init_memory_empties_every_log_and_reads_them_again()
         With_Device("DEVELOPER_PASSWORD",
                     Sub(form, device)
-                        Call_(form.Button_read_entire, "OnMouseDown", New MouseEventArgs(MouseButtons.Left, 1, 5, 5, 0))
+                        Read_All(form)
                         Assert.Equal({"Initialize entire flash?"}, Answering({"OK"}, AddressOf form.Button_init_Memory.PerformClick))
                         Assert.Equal(0UI, Get_(form, "Counter_Array")(1))
                         Assert.Equal(1, Get_(form, "Time_Log_Array").GetLength(0))
@@ -48,7 +48,7 @@ Public Class EventLogTests
     Public Sub Cancelled_confirmations_leave_device_and_window_unchanged()
         With_Device("DEVELOPER_PASSWORD",
                     Sub(form, device)
-                        Call_(form.Button_read_entire, "OnMouseDown", New MouseEventArgs(MouseButtons.Left, 1, 5, 5, 0))
+                        Read_All(form)
                         form.ComboBox_Sample_Rate.SelectedIndex = 5
                         Assert.Equal({"Changing the setting will clear the Time Log"}, Answering({"Cancel"}, AddressOf form.Button_change_Settings.PerformClick))
                         form.Button_read_Time_Log.PerformClick()
@@ -58,7 +58,7 @@ Public Class EventLogTests
                         Answering({"Cancel"}, AddressOf form.Button_clear_Event_log.PerformClick)
                         Answering({"Cancel"}, AddressOf form.Button_init_Memory.PerformClick)
                         Assert.Equal(8, form.DataGrid_Event_Log.Rows.Count)
-                        Call_(form.Button_read_entire, "OnMouseDown", New MouseEventArgs(MouseButtons.Left, 1, 5, 5, 0))
+                        Read_All(form)
                         Assert.Equal(5, form.ComboBox_Sample_Rate.SelectedIndex)
                         Assert.Equal(79, Get_(form, "Time_Log_Array").GetLength(0))
                         Assert.Equal(8, form.DataGrid_Event_Log.Rows.Count)

@@ -8,11 +8,6 @@ Public Class FileTests
         Directory.CreateDirectory(Folder)
     End Sub
 
-    Private Function Read_All(form As Erweiterte_Diagnose_Form) As Erweiterte_Diagnose_Form
-        Call_(form.Button_read_entire, "OnMouseDown", New MouseEventArgs(MouseButtons.Left, 1, 5, 5, 0))
-        Return form
-    End Function
-
     Private Function Export(form As Erweiterte_Diagnose_Form, name As String) As Byte()
         Answering({Path.Combine(Folder, name)}, AddressOf form.Button_export_Log.PerformClick)
         Return File.ReadAllBytes(Path.Combine(Folder, name))

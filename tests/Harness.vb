@@ -109,6 +109,12 @@ Friend Module Harness
         Return type.GetField(name, BindingFlags.Instance Or BindingFlags.NonPublic Or BindingFlags.Public)
     End Function
 
+    ''' <summary>Left-clicks "Read entire Log" as the user does.</summary>
+    Function Read_All(form As Erweiterte_Diagnose_Form) As Erweiterte_Diagnose_Form
+        Call_(form.Button_read_entire, "OnMouseDown", New MouseEventArgs(MouseButtons.Left, 1, 5, 5, 0))
+        Return form
+    End Function
+
     Function Get_(target As Object, name As String) As Object
         Return Field(target, name).GetValue(target)
     End Function

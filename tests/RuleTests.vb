@@ -47,7 +47,7 @@ Public Class RuleTests
         OnUI(Sub()
                  Dim form As Erweiterte_Diagnose_Form = New_Form("/nonexistent/COM9")
                  Assert.Equal({"/nonexistent/COM9 not available"},
-                              Answering({"OK"}, Sub() Call_(form.Button_read_entire, "OnMouseDown", New MouseEventArgs(MouseButtons.Left, 1, 5, 5, 0))))
+                              Answering({"OK"}, Sub() Read_All(form)))
              End Sub)
     End Sub
 

@@ -22,7 +22,7 @@ Public Class ViewTests
     Public Sub Time_log_view_zooms_shows_values_under_the_mouse_switches_channels_and_jumps_to_events()
         With_Device("",
                     Sub(form, device)
-                        Call_(form.Button_read_entire, "OnMouseDown", New MouseEventArgs(MouseButtons.Left, 1, 5, 5, 0))
+                        Read_All(form)
                         Dim box As PictureBox = form.Time_Log_PictureBox
                         form.ComboBox_Zoom.SelectedIndex = 7
                         Assert.Equal(2.0F, Get_(form, "Time_Log_Zoom"))
@@ -63,7 +63,7 @@ Public Class ViewTests
         Dim before() As String = IO.Directory.GetFiles(folder)
         With_Device("",
                     Sub(form, device)
-                        Call_(form.Button_read_entire, "OnMouseDown", New MouseEventArgs(MouseButtons.Left, 1, 5, 5, 0))
+                        Read_All(form)
                         Answering({"OK"}, AddressOf form.Button_Print.PerformClick)
                     End Sub)
         Dim until As Date = Date.Now.AddSeconds(30)
