@@ -29,7 +29,8 @@ Friend Module Harness
             Dim ready As New ManualResetEvent(False)
             Dim ui As New Thread(Sub()
                                      AddHandler Application.ThreadException, AddressOf Loop_Exception
-                                     ' The tests begin from the default settings.
+                                     ' The tests begin from the default settings; Mono resets only settings already read.
+                                     Dim saved As Specialized.StringCollection = RalreRix.My.MySettings.Default.ed_Settings
                                      RalreRix.My.MySettings.Default.Reset()
                                      Invoker = New Control()
                                      Invoker.CreateControl()

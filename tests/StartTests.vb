@@ -17,6 +17,8 @@ Public Class StartTests
 
     <Fact>
     Public Sub A_second_copy_asks_first_and_cancel_closes_it()
+        ' The first copy needs the key as well.
+        Set_Key("COM1", 2)
         Dim other As Process = Process.Start("mono", IO.Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "RalreRix.exe"))
         Try
             ' The check counts processes with this program's file name, which under Mono is Mono's own.
@@ -39,9 +41,9 @@ Public Class StartTests
                      Assert.True(form.Visible)
                  End Sub)
         Finally
-            other.Kill()
             ' Closing while the window loads saves the settings it has not loaded yet.
             RalreRix.My.MySettings.Default.Reset()
+            other.Kill()
         End Try
     End Sub
 End Class
