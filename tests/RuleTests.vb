@@ -14,9 +14,12 @@ Public Class RuleTests
                      form.open_Com()
                      form.SendFrame(&HAA, &H1E, 5, 0, 0)
                      form.SendFrame(&HAA, &HFF, &HFF, &HFF, &HFF)
-                     Threading.Thread.Sleep(300)
                      Dim sent(11) As Byte
-                     Assert.Equal(12, form.MSComm1.Read(sent, 0, 12))
+                     Dim count As Integer = 0
+                     form.MSComm1.ReadTimeout = 5000
+                     Do While count < 12
+                         count += form.MSComm1.Read(sent, count, 12 - count)
+                     Loop
                      form.MSComm1.Close()
                      Assert.Equal({&HAA, &H1E, 5, 0, 0, 50, &HAA, &HFF, &HFF, &HFF, &HFF, 85}, sent.Select(Function(b) CInt(b)))
                      Assert.Equal(1, form.crc(Frame(&H55, &H1F, 0, 2, 3, &H86)))

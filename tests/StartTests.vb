@@ -43,7 +43,9 @@ Public Class StartTests
         Finally
             ' Closing while the window loads saves the settings it has not loaded yet.
             RalreRix.My.MySettings.Default.Reset()
+            ' Gone before the next test's window counts the copies.
             other.Kill()
+            other.WaitForExit()
         End Try
     End Sub
 End Class
