@@ -10,5 +10,6 @@ saved=$(mktemp -d)
 [ -d "$key" ] && cp -r "$key" "$saved/key"
 trap 'rm -rf "$key"; [ -d "$saved/key" ] && cp -r "$saved/key" "$key"; rm -rf "$saved"' EXIT
 export MONO_IOMAP=all LD_PRELOAD="$top/stubs/ptyfix.so"
-# A dialog that no test answers would wait forever; the run is stopped after 20 minutes (it takes about one).
-xvfb-run -a -s "-screen 0 1600x1200x24" sh -c 'openbox & dotnet test "$@" -- RunConfiguration.TestSessionTimeout=1200000' sh "$top/tests" "$@"
+# Each test is listed as it ends. A dialog that no test answers would wait forever; the run is stopped after
+# 20 minutes (it takes about one).
+xvfb-run -a -s "-screen 0 1600x1200x24" sh -c 'openbox & dotnet test --logger "console;verbosity=normal" "$@" -- RunConfiguration.TestSessionTimeout=1200000' sh "$top/tests" "$@"
