@@ -46,8 +46,11 @@ Partial Public Class Erweiterte_Diagnose_Form
             Time_Log_Name(4) = "Position"
             For i = 0 To 4
                 ' CheckedListBox_View must already hold six items. Items 0 to 4 follow
-                ' Time_Log_Name, and item 5 is the event entry.
+                ' Time_Log_Name, and item 5 is the event entry. Mono drops the check mark of an
+                ' entry whose text is replaced, so it is set again.
+                Dim View_Checked As Boolean = CheckedListBox_View.GetItemChecked(i)
                 CheckedListBox_View.Items(i) = Time_Log_Name(i)
+                CheckedListBox_View.SetItemChecked(i, View_Checked)
             Next
             CheckedListBox_View.Items(5) = "Events"
             Label_Threshold.Text = "Schwelle"
@@ -151,7 +154,10 @@ Partial Public Class Erweiterte_Diagnose_Form
             Time_Log_Name(4) = "Position"
 
             For i = 0 To 4
+                ' Mono drops the check mark of an entry whose text is replaced, so it is set again.
+                Dim View_Checked As Boolean = CheckedListBox_View.GetItemChecked(i)
                 CheckedListBox_View.Items(i) = Time_Log_Name(i)
+                CheckedListBox_View.SetItemChecked(i, View_Checked)
             Next
             CheckedListBox_View.Items(5) = "Events"
             Label_Threshold.Text = "Threshold"
@@ -356,6 +362,9 @@ Partial Public Class Erweiterte_Diagnose_Form
                 My.Settings.ed_Settings.Add(Convert.ToByte(CheckedListBox_View.GetItemChecked(i)))
             End Try
         Next
+        ' Mono writes a collection changed in place as empty while it still counts as its default; set
+        ' through the property, it is written whole.
+        My.Settings.ed_Settings = My.Settings.ed_Settings
         My.Settings.Save()
 
     End Sub

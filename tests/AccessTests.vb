@@ -36,11 +36,19 @@ Public Class AccessTests
                  port.DropDownItems(4).PerformClick()
                  Assert.Equal("COM5", form.Com_Port)
                  Dim language As ToolStripMenuItem = Get_(form, "Settings_Item3")
+                 ' The language switch keeps each View entry's check state.
+                 Dim view As CheckedListBox = form.CheckedListBox_View
+                 Dim checks As Func(Of Boolean()) = Function() Enumerable.Range(0, 6).Select(AddressOf view.GetItemChecked).ToArray()
+                 For i As Integer = 0 To 5
+                     view.SetItemChecked(i, i <> 1)
+                 Next
                  language.DropDownItems(0).PerformClick()
                  Assert.Equal("QuavoLio Erweiterte Diagnose 4.02", form.Text)
                  Assert.Equal("Zeit seit dem Einschalten", form.DataGrid_Event_Log.Columns(1).HeaderText)
+                 Assert.Equal({True, False, True, True, True, True}, checks())
                  language.DropDownItems(1).PerformClick()
                  Assert.Equal("Time since power on", form.DataGrid_Event_Log.Columns(1).HeaderText)
+                 Assert.Equal({True, False, True, True, True, True}, checks())
                  Set_Key("COM7", 1)
                  Call_(form, "OnKeyDown", New KeyEventArgs(Keys.F5))
                  Assert.Equal("COM7", form.Com_Port)

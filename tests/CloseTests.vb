@@ -1,8 +1,17 @@
+Imports System.Configuration
+Imports System.IO
+Imports System.Reflection
 Imports RalreRix
 
 Public Class CloseTests
     <Fact>
     Public Sub Closing_saves_separator_and_view_flags_that_the_next_start_loads()
+        ' As on a new machine: no settings file yet. Mono's settings provider keeps its folder in userLocalPath.
+        OnUI(Sub()
+                 Dim provider As Type = GetType(SettingsProvider).Assembly.GetType("System.Configuration.CustomizableFileSettingsProvider")
+                 File.Delete(Path.Combine(provider.GetField("userLocalPath", BindingFlags.Static Or BindingFlags.NonPublic).GetValue(Nothing), "user.config"))
+                 RalreRix.My.MySettings.Default.Reload()
+             End Sub)
         With_Device("",
                     Sub(form, device)
                         CType(Get_(form, "CSV_Separator"), ToolStripTextBox).Text = "|"
