@@ -26,8 +26,9 @@ Public Class Debug
             Exit Sub
         End If
         ' Val reads leading digits, so "25x" gives 25 and "abc" gives 0. A fractional value is
-        ' rounded on conversion to Integer, so "12.7" gives 13.
-        Dim anzahl As Integer = Val(TextBox_create_Events.Text)
+        ' rounded on conversion to Integer, so "12.7" gives 13. A value beyond the Integer range is
+        ' held at its end, so the checks below clamp it.
+        Dim anzahl As Integer = Math.Max(Math.Min(Val(TextBox_create_Events.Text), Integer.MaxValue), Integer.MinValue)
 
         ' Out-of-range values are clamped and written back, so the box shows the count actually
         ' sent.
@@ -49,7 +50,7 @@ Public Class Debug
             MsgBox(Erweiterte_Diagnose_Form.Com_Port + " not available", MsgBoxStyle.Exclamation)
             Exit Sub
         End If
-        Dim anzahl As Integer = Val(TextBox_create_Time_Changed.Text)
+        Dim anzahl As Integer = Math.Max(Math.Min(Val(TextBox_create_Time_Changed.Text), Integer.MaxValue), Integer.MinValue)
 
         If anzahl <= 0 Then
             TextBox_create_Time_Changed.Text = 1
@@ -70,7 +71,7 @@ Public Class Debug
             MsgBox(Erweiterte_Diagnose_Form.Com_Port + " not available", MsgBoxStyle.Exclamation)
             Exit Sub
         End If
-        Dim anzahl As Integer = Val(TextBox_create_Time_Unchanged.Text)
+        Dim anzahl As Integer = Math.Max(Math.Min(Val(TextBox_create_Time_Unchanged.Text), Integer.MaxValue), Integer.MinValue)
 
         If anzahl <= 0 Then
             TextBox_create_Time_Unchanged.Text = 1
@@ -103,7 +104,7 @@ Public Class Debug
             Exit Sub
         End If
         ' The value is in minutes, as the label says. The default of 1440 is 24 hours.
-        Dim anzahl As Integer = Val(TextBox_save_Time.Text)
+        Dim anzahl As Integer = Math.Max(Math.Min(Val(TextBox_save_Time.Text), Integer.MaxValue), Integer.MinValue)
 
         If anzahl <= 0 Then
             TextBox_save_Time.Text = 1

@@ -336,7 +336,7 @@ Partial Public Class Erweiterte_Diagnose_Form
         PrintDialog = New PrintDialog()
         PrintPreviewDialog = New PrintPreviewDialog()
 
-        PrintPreviewDialog.Location = New Point(Me.Top, Me.Left)
+        PrintPreviewDialog.Location = New Point(Me.Left, Me.Top)
         PrintPreviewDialog.ClientSize = New Size(Me.Width, Me.Height)
         PrintPreviewDialog.UseAntiAlias = True
     End Sub
@@ -486,11 +486,12 @@ Partial Public Class Erweiterte_Diagnose_Form
 
     Private Sub Erweiterte_Diagnose_Form_KeyDown(sender As Object, e As System.Windows.Forms.KeyEventArgs) Handles Me.KeyDown
         ' F5 reloads the registry settings and rebuilds all language-dependent texts and the event
-        ' log columns.
+        ' log columns; rebuilding the columns removes the rows, so the grid is filled again.
         If e.KeyData = Keys.F5 Then
             read_PSCS_Registry()
             Set_Language(Language)
             init_Event_Log()
+            Event_Log_decompress(Event_Log_compressed_Size)
 
         End If
     End Sub

@@ -293,7 +293,8 @@ DB_Err_0:
                     End If
                 End Try
 
-                Line_Number += Log_Time_index
+                ' Log_Time_index is the last row's index, so the next file goes on one after it.
+                Line_Number += Log_Time_index + 1
 
                 Log_Time_Suffix = "(" & CStr(Time_Step + 1) & ")"
 
@@ -487,6 +488,7 @@ DB_Err_0:
         Dim Log_File_Extension_Byte1 As Byte
         Dim Log_File_Extension_Byte2 As Byte
         Dim i As Long
+        Dim fs As IO.FileStream = Nothing
 
         Dim OpenFileDialog_Log As New OpenFileDialog()
 
@@ -499,7 +501,7 @@ DB_Err_0:
         If OpenFileDialog_Log.ShowDialog() = DialogResult.OK Then
 
             ' Open the file
-            Dim fs As New IO.FileStream(OpenFileDialog_Log.FileName, IO.FileMode.Open)
+            fs = New IO.FileStream(OpenFileDialog_Log.FileName, IO.FileMode.Open)
 
             ' Create the reader
             Dim reader As New System.IO.BinaryReader(fs)
@@ -520,7 +522,7 @@ DB_Err_0:
             LogFileFilter = LogFileFilter1.Split(";")
             ' A file with a different tag or version is skipped without a message and the current
             ' data is kept.
-            If LogFileFilter(0) = "QuavoLio" And LogFileFilter(1) = Log_Version Then
+            If LogFileFilter(0) = "QuavoLio" AndAlso LogFileFilter(1) = Log_Version Then
 
                 '---------------------------------------
                 ' clear all arrays
@@ -596,9 +598,9 @@ DB_Err_0:
                 Next i
                 Event_Log_decompress(Event_Log_compressed_Size)
 
-                ' read end bytes
-                Log_File_Extension_Byte1 = CByte(fs.ReadByte())
-                Log_File_Extension_Byte2 = CByte(fs.ReadByte())
+                ' read end bytes (-1 at the end of a truncated file gives 255, not the end mark)
+                Log_File_Extension_Byte1 = CByte(fs.ReadByte() And &HFF&)
+                Log_File_Extension_Byte2 = CByte(fs.ReadByte() And &HFF&)
                 If Log_File_Extension_Byte1 = &H3C And Log_File_Extension_Byte2 = &H3C Then
                 Else
                     GoTo open_Err_Log_File
@@ -634,6 +636,7 @@ DB_Err_0:
 
 open_Err_Log_File_CRC32:
 
+        fs.Close()
         clear_Logs()
 
         MsgBox(Msg_Text(1), MsgBoxStyle.Critical Or 0, Nothing)
@@ -642,6 +645,7 @@ open_Err_Log_File_CRC32:
 
 open_Err_Log_File:
 
+        fs.Close()
         clear_Logs()
 
         MsgBox(Msg_Text(2), MsgBoxStyle.Critical Or 0, Nothing)
@@ -672,7 +676,8 @@ open_Err_Log_File:
         Event_Log_Array_Size = 0
 
         ' set all arrays to defaults
-        ' clean Counters
+        ' clean Counters; an imported file may have left fewer than the default size
+        ReDim Counter_Array(Counter_Array_Size)
         For i = 0 To Counter_Array_Size
             Counter_Array(i) = 0
         Next i

@@ -277,8 +277,11 @@ Partial Public Class Erweiterte_Diagnose_Form
                 width = 0
             End If
             ' The fill is inset 1 pixel so it stays inside the bar's border.
-            ProgressBar_Time_Log_Memory.CreateGraphics().FillRectangle(
+            Using Bar_Graphics As Graphics = ProgressBar_Time_Log_Memory.CreateGraphics()
+                Bar_Graphics.FillRectangle(
         RectangeleBrush, 1, 1, width, ProgressBar_Time_Log_Memory.Height - 2)
+            End Using
+            RectangeleBrush.Dispose()
     End Sub
 
         Private Sub read_Time_Log()

@@ -308,7 +308,7 @@ Partial Public Class Erweiterte_Diagnose_Form
             ' Scroll value that places the jump time, counted back from the newest sample at
             ' Maximum. The last term is only the rounding difference between half the width and
             ' XH.
-            Dim TempScrPos As Long = Time_Log_ScrollBar.Maximum - ((CT - Time_Log_Jump_Time) * TempTlz) + ((Xe - Xa) / 2 - XH)    'calculate requiered scroll bar positon
+            Dim TempScrPos As Long = Time_Log_ScrollBar.Maximum - ((CT - Time_Log_Jump_Time) / TB * TempTlz) + ((Xe - Xa) / 2 - XH)    'calculate requiered scroll bar positon
 
             ' Values from half the width up to Maximum are applied directly. Beyond Maximum the
             ' view is pinned to the newest sample, and the message is shown only when the target
@@ -435,6 +435,9 @@ Partial Public Class Erweiterte_Diagnose_Form
 
                     For C = 0 To AN - 1 Step 1
                         If AV(C) = 1 Then
+                            ' A channel before may have moved the end points to the edge.
+                            XP2 = Xe - (G * TempTlz) + ZXP
+                            XP3 = Xe - ((G - 1) * TempTlz) + ZXP
                             ' Time_Log_Scale(C) must be non-zero. The full Scale range spans the
                             ' plot height; e.g. Scale 1000 over 400 px gives 0.4 px per unit.
                             PL(C) = (Ye - Ya) / Time_Log_Scale(C) 'pixel per value

@@ -67,7 +67,10 @@ Partial Public Class Erweiterte_Diagnose_Form
             ProgressBarWith = 0
         End If
 
-        ProgressBar_Event_Log_Memory.CreateGraphics.FillRectangle(Figure_Color, 1, 1, ProgressBarWith, ProgressBar_Event_Log_Memory.Height - 2)
+        Using Bar_Graphics As Graphics = ProgressBar_Event_Log_Memory.CreateGraphics
+            Bar_Graphics.FillRectangle(Figure_Color, 1, 1, ProgressBarWith, ProgressBar_Event_Log_Memory.Height - 2)
+        End Using
+        Figure_Color.Dispose()
     End Sub
 
     Private Sub Button_read_Event_Log_Click(sender As Object, e As EventArgs) Handles Button_read_Event_Log.Click

@@ -577,11 +577,11 @@ Partial Public Class Erweiterte_Diagnose_Form
 
         ' Loop over the data to be checksummed.
         For Each value As UInteger In data
+            ' Use XOR to "add" the next data value.
+            crc32 = crc32 Xor value
+
             ' Loop over the bits in value.
             For bit_num = 0 To 31
-                ' Use XOR to "add" the next data value.
-                crc32 = crc32 Xor value
-
                 ' See if bit bit_num of crc32 is 1.
                 If (crc32 And 1UI) = 1 Then
                     ' Shift and XOR with the polynomial "0xedb88320".
@@ -598,9 +598,10 @@ Partial Public Class Erweiterte_Diagnose_Form
     End Function
 
     Private Sub read_PSCS_Registry()
-        ' The key must exist. OpenSubKey returns Nothing otherwise, and the first GetValue call
-        ' then throws.
+        ' OpenSubKey returns Nothing when the key is missing; port and language then keep their
+        ' values.
         Using key As RegistryKey = Registry.CurrentUser.OpenSubKey("Software\CyvaTor GmbH\PSCS\3.x\")
+            If key Is Nothing Then Exit Sub
             Dim obj As Object = key.GetValue("Language")
 
             Com_Port = key.GetValue("COMPORT")

@@ -17,6 +17,8 @@ Public Class EventLogTests
                         Assert.Equal("error count = 3/8", grid.Rows(0).Cells(2).ToolTipText)
                         Call_(grid, "OnColumnHeaderMouseClick", New DataGridViewCellMouseEventArgs(0, -1, 0, 0, New MouseEventArgs(MouseButtons.Left, 1, 0, 0, 0)))
                         Assert.Equal("Power on", grid.Rows(0).Cells(3).Value)
+                        Call_(form, "OnKeyDown", New KeyEventArgs(Keys.F5))
+                        Assert.Equal(8, grid.Rows.Count)
                     End Sub)
     End Sub
 

@@ -54,6 +54,11 @@ Public Class FileTests
                  Assert.Equal({"Invalide Log file"}, Import(form, "d.log", damaged))
                  Assert.Equal(0UI, Get_(form, "Counter_Array")(1))
                  Assert.Equal(0, form.DataGrid_Event_Log.Rows.Count)
+                 ' The rejected file is closed again.
+                 Using New FileStream(Path.Combine(Folder, "d.log"), FileMode.Open, FileAccess.ReadWrite, FileShare.None)
+                 End Using
+                 Assert.Equal({"Invalide Log file"}, Import(form, "t.log", data.Take(data.Length - 2).ToArray()))
+                 Assert.Empty(Import(form, "f.log", System.Text.Encoding.ASCII.GetBytes("notes>>")))
 
                  Assert.Empty(Import(form, "b.log", data))
                  Dim changed() As Byte = data.Clone()
@@ -61,6 +66,13 @@ Public Class FileTests
                  Assert.Equal({"CRC Error"}, Import(form, "e.log", changed))
                  Assert.Equal(0UI, Get_(form, "Counter_Array")(1))
                  Assert.Equal(1, Get_(form, "Time_Log_Array").GetLength(0))
+
+                 ' A file with five counters whose checksum fails.
+                 Dim counters As Integer = Array.IndexOf(data, CByte(62)) + 2 + 14 * 4
+                 Dim few As List(Of Byte) = data.ToList()
+                 few.RemoveRange(counters + 5 * 4, 35 * 4)
+                 few(counters - 45) = 5
+                 Assert.Equal({"CRC Error"}, Import(form, "g.log", few.ToArray()))
              End Sub)
     End Sub
 

@@ -58,9 +58,10 @@ Public Class RuleTests
     Public Sub CRC32_depends_on_every_word_and_its_order()
         OnUI(Sub()
                  Dim form As Erweiterte_Diagnose_Form = New_Form("COM1")
+                 ' The CRC-32 of the words' bytes, low byte first.
                  Assert.Equal(0UI, form.get_CRC32({}))
-                 Assert.Equal(&H99F8B878UI, form.get_CRC32({1UI, 2UI}))
-                 Assert.Equal(&H5552B8E7UI, form.get_CRC32({2UI, 1UI}))
+                 Assert.Equal(&H381177CUI, form.get_CRC32({1UI, 2UI}))
+                 Assert.Equal(&H9FBBBF71UI, form.get_CRC32({2UI, 1UI}))
              End Sub)
     End Sub
 

@@ -12,6 +12,13 @@ Public Class StartTests
                  form = New_Form("COM1", 1)
                  Assert.Equal("QuavoLio Erweiterte Diagnose 4.02", form.Text)
                  Assert.Equal("Log auslesen", form.Button_read_entire.Text)
+                 ' Without the key the port and the language keep their defaults.
+                 Microsoft.Win32.Registry.CurrentUser.DeleteSubKeyTree("Software\CyvaTor GmbH\PSCS\3.x")
+                 RalreRix.My.MyProject.Forms.Erweiterte_Diagnose_Form = Nothing
+                 form = RalreRix.My.MyProject.Forms.Erweiterte_Diagnose_Form
+                 form.Show()
+                 Assert.Equal("COM1", form.Com_Port)
+                 Assert.Equal("Log auslesen", form.Button_read_entire.Text)
              End Sub)
     End Sub
 

@@ -43,10 +43,18 @@ Public Class ViewTests
                         Dim before As Integer = Count(Render(box), magenta)
                         form.CheckedListBox_View.SetItemChecked(4, False)
                         Assert.True(Count(Render(box), magenta) < before / 4, "magenta " & before)
-                        form.DataGrid_Event_Log.CurrentCell = form.DataGrid_Event_Log.Rows(1).Cells(0)
-                        Call_(form.DataGrid_Event_Log, "OnCellClick", New DataGridViewCellEventArgs(0, 1))
-                        Render(box)
-                        Assert.Equal(89900L, Get_(form, "Time_Log_Jump_Time"))
+                        ' The time log scrolls so that the event jumped to, 25 samples of 2 s back, stands in the middle.
+                        form.Width = 900
+                        form.DataGrid_Event_Log.CurrentCell = form.DataGrid_Event_Log.Rows(0).Cells(0)
+                        Call_(form.DataGrid_Event_Log, "OnCellClick", New DataGridViewCellEventArgs(0, 0))
+                        Dim image As Bitmap = Render(box)
+                        Assert.Equal(89950L, Get_(form, "Time_Log_Jump_Time"))
+                        Dim marker() As Integer = Enumerable.Range(0, image.Width).Where(
+                            Function(px)
+                                Dim c As Color = image.GetPixel(px, box.Height - 38)
+                                Return c.R < 60 AndAlso c.G > 90 AndAlso c.G < 150 AndAlso c.B > 170
+                            End Function).ToArray()
+                        Assert.InRange(marker.Average(), 50 + (box.Width - 65) / 2 - 2, 50 + (box.Width - 65) / 2 + 2)
                         Assert.Equal(9, form.ComboBox_Zoom.SelectedIndex)
                         Assert.Equal(0, Get_(form, "Time_Log_Jump_Flag"))
                     End Sub)
