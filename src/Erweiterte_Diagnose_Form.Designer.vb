@@ -238,7 +238,7 @@ Partial Class Erweiterte_Diagnose_Form
         '
         Me.ProgressBar_Time_Log_Memory.Location = New System.Drawing.Point(850, 24)
         Me.ProgressBar_Time_Log_Memory.Name = "ProgressBar_Time_Log_Memory"
-        Me.ProgressBar_Time_Log_Memory.Size = New System.Drawing.Size(119, Reboot_Error)
+        Me.ProgressBar_Time_Log_Memory.Size = New System.Drawing.Size(119, 20)
         Me.ProgressBar_Time_Log_Memory.Step = 1
         Me.ProgressBar_Time_Log_Memory.TabIndex = 611
         '
@@ -246,7 +246,7 @@ Partial Class Erweiterte_Diagnose_Form
         '
         Me.ProgressBar_Event_Log_Memory.Location = New System.Drawing.Point(850, 24)
         Me.ProgressBar_Event_Log_Memory.Name = "ProgressBar_Event_Log_Memory"
-        Me.ProgressBar_Event_Log_Memory.Size = New System.Drawing.Size(116, Reboot_Error)
+        Me.ProgressBar_Event_Log_Memory.Size = New System.Drawing.Size(116, 20)
         Me.ProgressBar_Event_Log_Memory.Step = 1
         Me.ProgressBar_Event_Log_Memory.TabIndex = 613
         '
@@ -354,7 +354,7 @@ Partial Class Erweiterte_Diagnose_Form
         Me.TextBox_Password.BorderStyle = System.Windows.Forms.BorderStyle.FixedSingle
         Me.TextBox_Password.Location = New System.Drawing.Point(9, 26)
         Me.TextBox_Password.Name = "TextBox_Password"
-        Me.TextBox_Password.Size = New System.Drawing.Size(244, Reboot_Error)
+        Me.TextBox_Password.Size = New System.Drawing.Size(244, 20)
         Me.TextBox_Password.TabIndex = 3
         '
         'Button_ok_Pas

@@ -280,11 +280,11 @@ Partial Public Class Erweiterte_Diagnose_Form
                 ' Read_Time keeps the time of the latest reboot seen so far in log order. A later
                 ' event at 1300 after a reboot at 1000 gets Convert_time(300) below.
                 If Event_Code = Reboot_Error Then
-                    If Reboot > 0 And Time < &H3FFFFFF Then Error_Count = Convert_time(Time - Read_Time, 1, Reboot_Error)
+                    If Reboot > 0 And Time < &H3FFFFFF Then Error_Count = Convert_time(Time - Read_Time, 1, 20)
                     Read_Time = Time
                     Reboot += 1
                 End If
-                If Time - Read_Time > 0 And Time < &H3FFFFFF Then Error_Count = Convert_time(Time - Read_Time, 1, Reboot_Error)
+                If Time - Read_Time > 0 And Time < &H3FFFFFF Then Error_Count = Convert_time(Time - Read_Time, 1, 20)
                 ' A reboot row with a valid time always ends with "0s", since Read_Time was just
                 ' set to its own time.
                 If Event_Code = Reboot_Error And Time < &H3FFFFFF Then Error_Count = "0s"
@@ -295,7 +295,7 @@ Partial Public Class Erweiterte_Diagnose_Form
                 If Time < &H3FFFFFF Then
                     ' The age is taken from the device time stamp read before the log. Example:
                     ' stamp 5000 and event 4200 give Convert_time(800), shown with a leading "-".
-                    Read_Time_str = Convert_time(Event_Time_Stamp - Time, 1, Reboot_Error)
+                    Read_Time_str = Convert_time(Event_Time_Stamp - Time, 1, 20)
                 Else
                     Time = -1
                 End If

@@ -185,7 +185,7 @@ Partial Public Class Erweiterte_Diagnose_Form
         ' The scroll bar is placed inside the picture box on every paint so it follows size
         ' changes of the plot area.
         Time_Log_ScrollBar.Parent = Time_Log_PictureBox
-        Time_Log_ScrollBar.Location = New Drawing.Point(Xa, Ye + Reboot_Error)
+        Time_Log_ScrollBar.Location = New Drawing.Point(Xa, Ye + 20)
         Time_Log_ScrollBar.Height = 15
         Time_Log_ScrollBar.Width = Xe - Xa + 1
         Time_Log_ScrollBar.SmallChange = 1
@@ -323,7 +323,7 @@ Partial Public Class Erweiterte_Diagnose_Form
                     Event_Log_Error_Text = "Event out of range"                                 'place text in Print Message "VALUE OUT OF RANGE"
                     ' Event_Log_Flag counts paints, so the message stays for that many redraws
                     ' (see the countdown at the end).
-                    Event_Log_Flag = Reboot_Error                                               'set event log error alert flag
+                    Event_Log_Flag = 20                                               'set event log error alert flag
                 End If
             Else
                 If TempScrPos < (Xe - Xa) / 2 Then 'out of range
@@ -371,7 +371,7 @@ Partial Public Class Erweiterte_Diagnose_Form
                 If TG0 = 0 Then     'convert value to text
                     TB_text = "0s"
                 Else
-                    TB_text = "-" & Convert_time(TG0, 0, Reboot_Error)
+                    TB_text = "-" & Convert_time(TG0, 0, 20)
                 End If
                 e.Graphics.DrawString(TB_text, F1, Brush_Black, XT - 4, Ye + 6)    'print convert value
             End If
@@ -560,7 +560,7 @@ Partial Public Class Erweiterte_Diagnose_Form
 
                         PolygonPoints_Event(0) = New Drawing.Point(EL_XP3 - 15, 0)
                         PolygonPoints_Event(1) = New Drawing.Point(EL_XP3 + 15, 0)
-                        PolygonPoints_Event(2) = New Drawing.Point(EL_XP3, Reboot_Error)
+                        PolygonPoints_Event(2) = New Drawing.Point(EL_XP3, 20)
 
                         e.Graphics.DrawLine(PenErrorbar, EL_XP3, Ya + 15, EL_XP3, Ye - 1)
 
@@ -583,7 +583,7 @@ Partial Public Class Erweiterte_Diagnose_Form
                             e.Graphics.DrawPolygon(Pens_ErrorbarError, PolygonPoints_Event)
                             e.Graphics.DrawString(Format(LE, "00"), F_Errorbar, Brushes_ErrorbarErrorText, EL_XP3, 0, SF_C)
 
-                            e.Graphics.DrawLine(Pens_ErrorbarMiddleError, EL_XP3, Ya + Reboot_Error, EL_XP3, Ye - 1)
+                            e.Graphics.DrawLine(Pens_ErrorbarMiddleError, EL_XP3, Ya + 20, EL_XP3, Ye - 1)
                         End If
                         ' The dot at the bottom marks the entry last jumped to.
                         If Time_Log_Jump_Time = Event_Log_Array(G, 0) Then e.Graphics.FillEllipse(Brushes_EventLogMarker, EL_XP3 - 5, Ye - 5, 10, 10)

@@ -9,7 +9,7 @@ Partial Public Class Erweiterte_Diagnose_Form
     Private Sub Set_Language(ByVal l As Byte)
         ' Any value other than 1 selects English.
         If l = 1 Then ' 1 = Deutsch
-            Form_Name = "Erweiterte Diagnose 4.02"
+            Form_Name = "Erweiterte Diagnose " & Form_Version
             Me.Text = "QuavoLio " & Form_Name
             Msg_App_Count = "Das Programm läuft bereits. Möchten Sie eine zweite Instanz öffnen?"
 
@@ -117,7 +117,7 @@ Partial Public Class Erweiterte_Diagnose_Form
             Msg_Text(7) = "Event Log löschen?"
 
         Else
-            Form_Name = "Extended diagnostics 4.02"
+            Form_Name = "Extended diagnostics " & Form_Version
             Me.Text = "QuavoLio " & Form_Name
             Msg_App_Count = "The program is already running. Would you like to open a second instance?"
 
@@ -298,7 +298,7 @@ Partial Public Class Erweiterte_Diagnose_Form
         Me.Height = 1015
 
         'Versionsnummer einstellen
-        Debug.Text = "Debug (Build 160525)"
+        Debug.Text = "Debug (Build " & Build_Version & ")"
 
         'CSV Settings laden
         Try
@@ -539,10 +539,7 @@ Partial Public Class Erweiterte_Diagnose_Form
         Else
             If TextBox_Password.Text = "DEVELOPER_PASSWORD" Then
                 PictureBox_Schloss_1.Visible = True
-                ' Set_User_Level only shows the developer controls for level 20. This level
-                ' therefore depends on Reboot_Error having that value; any other value falls
-                ' through to the plain user view.
-                Diagnose_User_Level = Reboot_Error
+                Diagnose_User_Level = 20
             Else
                 PictureBox_Schloss_1.Visible = False
                 Diagnose_User_Level = 0
