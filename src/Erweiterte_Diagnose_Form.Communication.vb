@@ -85,10 +85,9 @@ Partial Public Class Erweiterte_Diagnose_Form
         ' This is pixels per percent. The bar height is its percentage times step_y, measured
         ' upward from pos_y_ende.
         step_y = (pos_y_ende - pos_y_start) / 100
-        Dim font_arial_11 As New Font("Arial", 10)
-        Dim Black As New SolidBrush(Color.Black)
-        Dim font_arial_9 As New Font("Arial", 8)
-        Dim font_arial_8 As New Font("Arial", 7)
+        Dim font_arial_10 As New Font("Arial", 10)
+        Dim font_arial_8 As New Font("Arial", 8)
+        Dim font_arial_7 As New Font("Arial", 7)
         Dim black_brush As New SolidBrush(Color.Black)
         Dim sf_right As New StringFormat()
         sf_right.Alignment = StringAlignment.Far
@@ -100,8 +99,6 @@ Partial Public Class Erweiterte_Diagnose_Form
         Dim center_text As New StringFormat()
         center_text.Alignment = StringAlignment.Center
         Dim Pen_g As New Pen(Color.Gray, 1)
-        Dim weis_brush As New SolidBrush(Color.White)
-        Dim font_arial_10n As New Font("Arial", 8)
         Dim blue_brush As New SolidBrush(Color.Blue)
         Dim white_brush As New SolidBrush(Color.White)
 
@@ -110,8 +107,8 @@ Partial Public Class Erweiterte_Diagnose_Form
         Dim blue_pen As New Pen(Color.Blue, step_x)
 
         'weisse Balken
-        e.Graphics.FillRectangle(weis_brush, pos_mittel_zoom_start, pos_y_start, pos_mittel_zoom_ende - pos_mittel_zoom_start, pos_y_ende - pos_y_start)
-        e.Graphics.FillRectangle(weis_brush, pos_schnell_zoom_start, pos_y_start, pos_schnell_zoom_ende - pos_schnell_zoom_start, pos_y_ende - pos_y_start)
+        e.Graphics.FillRectangle(white_brush, pos_mittel_zoom_start, pos_y_start, pos_mittel_zoom_ende - pos_mittel_zoom_start, pos_y_ende - pos_y_start)
+        e.Graphics.FillRectangle(white_brush, pos_schnell_zoom_start, pos_y_start, pos_schnell_zoom_ende - pos_schnell_zoom_start, pos_y_ende - pos_y_start)
 
 
         'Zoomrahmen senkrecht
@@ -121,15 +118,15 @@ Partial Public Class Erweiterte_Diagnose_Form
         e.Graphics.DrawLine(Pen_g, pos_schnell_zoom_ende, pos_y_start, pos_schnell_zoom_ende, pos_y_ende + 5)
 
         ' Counter_Array_Name must hold at least 14 entries.
-        e.Graphics.DrawString(Counter_Array_Name(9), font_arial_11, Black, pos_mittel_zoom_start + step_x * 3, 0, center_text)
-        e.Graphics.DrawString(Counter_Array_Name(10), font_arial_11, Black, pos_schnell_zoom_start + step_x * 9.6, 0, center_text)
-        e.Graphics.DrawString(Counter_Array_Name(1), font_arial_9, black_brush, pos_mittel_zoom_ende, pos_y_start + (pos_y_ende - pos_y_start) / 2, vertical_text_center)
-        e.Graphics.DrawString(Counter_Array_Name(5), font_arial_9, black_brush, pos_schnell_zoom_ende, pos_y_start + (pos_y_ende - pos_y_start) / 2, vertical_text_center)
-        e.Graphics.DrawString(Counter_Array_Name(11), font_arial_8, black_brush, pos_mittel_zoom_start + step_x - 5, pos_y_ende + 5, vertical_text_bottom)
-        e.Graphics.DrawString(Counter_Array_Name(12), font_arial_8, black_brush, pos_mittel_zoom_start + step_x * 3 - 5, pos_y_ende + 5, vertical_text_bottom)
-        e.Graphics.DrawString(Counter_Array_Name(13), font_arial_8, black_brush, pos_mittel_zoom_start + step_x * 5 - 5, pos_y_ende + 5, vertical_text_bottom)
+        e.Graphics.DrawString(Counter_Array_Name(9), font_arial_10, black_brush, pos_mittel_zoom_start + step_x * 3, 0, center_text)
+        e.Graphics.DrawString(Counter_Array_Name(10), font_arial_10, black_brush, pos_schnell_zoom_start + step_x * 9.6, 0, center_text)
+        e.Graphics.DrawString(Counter_Array_Name(1), font_arial_8, black_brush, pos_mittel_zoom_ende, pos_y_start + (pos_y_ende - pos_y_start) / 2, vertical_text_center)
+        e.Graphics.DrawString(Counter_Array_Name(5), font_arial_8, black_brush, pos_schnell_zoom_ende, pos_y_start + (pos_y_ende - pos_y_start) / 2, vertical_text_center)
+        e.Graphics.DrawString(Counter_Array_Name(11), font_arial_7, black_brush, pos_mittel_zoom_start + step_x - 5, pos_y_ende + 5, vertical_text_bottom)
+        e.Graphics.DrawString(Counter_Array_Name(12), font_arial_7, black_brush, pos_mittel_zoom_start + step_x * 3 - 5, pos_y_ende + 5, vertical_text_bottom)
+        e.Graphics.DrawString(Counter_Array_Name(13), font_arial_7, black_brush, pos_mittel_zoom_start + step_x * 5 - 5, pos_y_ende + 5, vertical_text_bottom)
         For Cnt = 0 To 9
-            e.Graphics.DrawString((Cnt * 10).ToString & "-" & ((Cnt + 1) * 10).ToString & "%", font_arial_9, black_brush, pos_schnell_zoom_start + step_x + step_x * Cnt * 2 - 5, pos_y_ende + 5, vertical_text_bottom)
+            e.Graphics.DrawString((Cnt * 10).ToString & "-" & ((Cnt + 1) * 10).ToString & "%", font_arial_8, black_brush, pos_schnell_zoom_start + step_x + step_x * Cnt * 2 - 5, pos_y_ende + 5, vertical_text_bottom)
         Next
 
         Dim y As Single
@@ -151,8 +148,8 @@ Partial Public Class Erweiterte_Diagnose_Form
             Else
                 prozent_text = "0%"
             End If
-            e.Graphics.DrawString(prozent_text.PadLeft(4), font_arial_9, black_brush, pos_mittel_zoom_start - 10, y - 7, sf_right)
-            e.Graphics.DrawString(prozent_text.PadLeft(4), font_arial_9, black_brush, pos_schnell_zoom_start - 10, y - 7, sf_right)
+            e.Graphics.DrawString(prozent_text.PadLeft(4), font_arial_8, black_brush, pos_mittel_zoom_start - 10, y - 7, sf_right)
+            e.Graphics.DrawString(prozent_text.PadLeft(4), font_arial_8, black_brush, pos_schnell_zoom_start - 10, y - 7, sf_right)
             y = y + y_step
             y_wert = y_wert - y_wert_step
         Next
@@ -170,9 +167,9 @@ Partial Public Class Erweiterte_Diagnose_Form
                 ' A value above 5 is written in white inside the bar. A shorter bar cannot hold
                 ' the text, so the value goes 12 px above it in blue.
                 If Ausgabe_x_mittel(Cnt) > 5 Then
-                    e.Graphics.DrawString(Ausgabe_x_mittel(Cnt), font_arial_10n, white_brush, x_pos, y_pos, center_text)
+                    e.Graphics.DrawString(Ausgabe_x_mittel(Cnt), font_arial_8, white_brush, x_pos, y_pos, center_text)
                 Else
-                    e.Graphics.DrawString(Ausgabe_x_mittel(Cnt), font_arial_10n, blue_brush, x_pos, y_pos - 12, center_text)
+                    e.Graphics.DrawString(Ausgabe_x_mittel(Cnt), font_arial_8, blue_brush, x_pos, y_pos - 12, center_text)
                 End If
             End If
         Next
@@ -185,9 +182,9 @@ Partial Public Class Erweiterte_Diagnose_Form
             e.Graphics.DrawLine(blue_pen, x_pos, y_pos, x_pos, pos_y_ende)
             If Ausgabe_x_schnell(Cnt) > 0 Then
                 If Ausgabe_x_schnell(Cnt) > 5 Then
-                    e.Graphics.DrawString(Ausgabe_x_schnell(Cnt), font_arial_10n, white_brush, x_pos, y_pos, center_text)
+                    e.Graphics.DrawString(Ausgabe_x_schnell(Cnt), font_arial_8, white_brush, x_pos, y_pos, center_text)
                 Else
-                    e.Graphics.DrawString(Ausgabe_x_schnell(Cnt), font_arial_10n, blue_brush, x_pos, y_pos - 12, center_text)
+                    e.Graphics.DrawString(Ausgabe_x_schnell(Cnt), font_arial_8, blue_brush, x_pos, y_pos - 12, center_text)
                 End If
             End If
 
@@ -506,7 +503,7 @@ Partial Public Class Erweiterte_Diagnose_Form
                     If MSComm1.BytesToRead >= 6 Then
                         s = ChrW(MSComm1.ReadByte) & ChrW(MSComm1.ReadByte) & ChrW(MSComm1.ReadByte) & ChrW(MSComm1.ReadByte) & ChrW(MSComm1.ReadByte) & ChrW(MSComm1.ReadByte)
                         ' Diagnostic replies must start with 86. On a bad header or checksum the
-                        ' function returns 0 without setting Read_Log_Canncle_Flag. Only a
+                        ' function returns 0 without setting Read_Log_Cancel_Flag. Only a
                         ' timeout, a closed port or an exception sets it.
                         If AscW(Mid(s, 1)) <> 86 Then
                             ReadDiagFromDRADEREX = 0
@@ -527,12 +524,12 @@ Partial Public Class Erweiterte_Diagnose_Form
                     TimeCnt += 1
                 End While
             Catch
-                Read_Log_Canncle_Flag = 1
+                Read_Log_Cancel_Flag = 1
             End Try
         End If
 
         ReadDiagFromDRADEREX = 0
-        Read_Log_Canncle_Flag = 1
+        Read_Log_Cancel_Flag = 1
         Exit Function
 
     End Function

@@ -49,7 +49,7 @@ Partial Public Class Erweiterte_Diagnose_Form
     End Sub
 
     Private Sub Set_Event_Log_Memory_usage()
-        Dim ProgressBarWith As Integer
+        Dim ProgressBarWidth As Integer
         Dim Figure_Color As New SolidBrush(Color.FromArgb(6, 176, 37))
 
         ' Repainting first erases the previous fill. The fill drawn below is not kept and
@@ -61,14 +61,14 @@ Partial Public Class Erweiterte_Diagnose_Form
             ' and the bar width is Width/100*25. The check above avoids dividing by zero.
             Event_Log_Memory_usage = Int(Event_Log_compressed_Size / Event_Log_Memory_Size * 100)
             Label_Event_Log_Memory.Text = Memory_Str & " " & CStr(Event_Log_Memory_usage) & "%"
-            ProgressBarWith = ProgressBar_Event_Log_Memory.Width / 100 * Event_Log_Memory_usage
+            ProgressBarWidth = ProgressBar_Event_Log_Memory.Width / 100 * Event_Log_Memory_usage
         Else
             Label_Event_Log_Memory.Text = Memory_Str & " 0%"
-            ProgressBarWith = 0
+            ProgressBarWidth = 0
         End If
 
         Using Bar_Graphics As Graphics = ProgressBar_Event_Log_Memory.CreateGraphics
-            Bar_Graphics.FillRectangle(Figure_Color, 1, 1, ProgressBarWith, ProgressBar_Event_Log_Memory.Height - 2)
+            Bar_Graphics.FillRectangle(Figure_Color, 1, 1, ProgressBarWidth, ProgressBar_Event_Log_Memory.Height - 2)
         End Using
         Figure_Color.Dispose()
     End Sub
@@ -103,7 +103,7 @@ Partial Public Class Erweiterte_Diagnose_Form
             RalreRix_Com_Flag = True
 
             Read_Event_Log_Flag = 1
-            Read_Log_Canncle_Flag = 0
+            Read_Log_Cancel_Flag = 0
 
             ' The one-shot redraw timer is stopped during the transfer and re-armed after
             ' decompression.
@@ -156,7 +156,7 @@ Partial Public Class Erweiterte_Diagnose_Form
             ReDim Event_Log_compressed_Array(CInt(Event_Log_compressed_Size))
             For i = 0 To Event_Log_compressed_Size - 1
                 Lies_Diagnose(&H64, Byte1, Byte2, Byte3, Byte4, i, 0)
-                If Read_Log_Canncle_Flag = 1 Then
+                If Read_Log_Cancel_Flag = 1 Then
                     Exit For
                 Else
                     Event_Log_compressed_Array(i) = Byte1 << 24 Or Byte2 << 16 Or Byte3 << 8 Or Byte4
@@ -314,7 +314,7 @@ Partial Public Class Erweiterte_Diagnose_Form
 
                 ' On cancel the current row stays in the grid, but the loop exits before j
                 ' advances.
-                If Read_Log_Canncle_Flag = 1 Then
+                If Read_Log_Cancel_Flag = 1 Then
                     Exit For
                 End If
                 j += 1 'index of event log array
@@ -398,7 +398,7 @@ Partial Public Class Erweiterte_Diagnose_Form
         If MSComm1.IsOpen = True And Read_Time_Log_Flag = 0 And Read_Event_Log_Flag = 0 Then
             RalreRix_Com_Flag = True
 
-            Read_Log_Canncle_Flag = 0
+            Read_Log_Cancel_Flag = 0
             Read_Counter_Log_Flag = 1
 
             ' This reset uses the previous size, because the new size is read afterwards.
@@ -425,7 +425,7 @@ Partial Public Class Erweiterte_Diagnose_Form
                 ' Index 0 is never read and stays 0 after the reset above.
                 For i = 1 To Counter_Array_Size - 1
                     Lies_Diagnose(&H60, Byte1, Byte2, Byte3, Byte4, i, 0)
-                    If Read_Log_Canncle_Flag = 1 Then
+                    If Read_Log_Cancel_Flag = 1 Then
                         Exit For
                     Else
                         Counter_Array(i) = Byte1 << 24 Or Byte2 << 16 Or Byte3 << 8 Or Byte4
@@ -484,18 +484,16 @@ Partial Public Class Erweiterte_Diagnose_Form
         Dim step_x As Integer = 20
         Dim set_x As Integer = Counter_PictureBox.Width - 1
         Dim set_y As Integer = Counter_PictureBox.Height - 16
-        Dim font_small As New Font("Arial", 10)
-        Dim text_brush1 As New SolidBrush(Color.Black)
         Dim font_norm As New Font("Arial", 10)
         Dim font_norm_bold As New Font("Arial", 10, FontStyle.Bold)
         Dim text_brush As New SolidBrush(Color.Black)
-        Dim rectangle1 As New Pen(Color.Gray, 1)
+        Dim gray_pen As New Pen(Color.Gray, 1)
         Dim block_brush As New SolidBrush(Color.White)
 
         e.Graphics.FillRectangle(block_brush, 0, 15, set_x, set_y)
-        e.Graphics.DrawRectangle(rectangle1, 0, 15, set_x, set_y)
+        e.Graphics.DrawRectangle(gray_pen, 0, 15, set_x, set_y)
 
-        e.Graphics.DrawString(Counter_Array_Name(0), font_small, text_brush1, 0, 0)
+        e.Graphics.DrawString(Counter_Array_Name(0), font_norm, text_brush, 0, 0)
         e.Graphics.DrawString(Counter_Array_Name(1), font_norm, text_brush, 5, 5 + step_x * 1)
         e.Graphics.DrawString(Counter_Array_Name(2), font_norm, text_brush, 5, 5 + step_x * 2)
         e.Graphics.DrawString(Counter_Array_Name(3), font_norm, text_brush, 5, 5 + step_x * 3)

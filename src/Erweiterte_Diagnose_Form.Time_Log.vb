@@ -93,21 +93,21 @@ Partial Public Class Erweiterte_Diagnose_Form
     ''' Actuator_Type keep their previous values.
     ''' </summary>
     Private Sub read_DRADEREX_Info()
-            Dim Array_H As Long
-            Dim akt_Temperatur
+            Dim SN_High As Long
+            Dim Parameter_Value As Long
             ' Invariant culture with quoted separators keeps the fixed layout that the printout
             ' splits by character count.
             Log_Time_Str = Date.Now.ToString("dd'.'MM'.'yyyy HH':'mm':'ss", System.Globalization.CultureInfo.InvariantCulture)
             If (MSComm1.IsOpen) Then
-                Liesparameter(akt_Temperatur, 0)
+                Liesparameter(Parameter_Value, 0)
                 ' Parameter 0 holds major in the high byte and minor in the low byte. Example: 515
                 ' gives "V2.3".
-                Dim fw As String = "V" & Int(akt_Temperatur / 256) & "." & akt_Temperatur Mod 256
-                Liesparameter(Array_H, 99)
-                Liesparameter(akt_Temperatur, 100)
+                Dim fw As String = "V" & Int(Parameter_Value / 256) & "." & Parameter_Value Mod 256
+                Liesparameter(SN_High, 99)
+                Liesparameter(Parameter_Value, 100)
                 ' Parameter 99 is the upper 16 bits and parameter 100 the lower. Example: 1 and 5
                 ' give 65541.
-                Dim sn As String = CStr(Array_H * 65536 + akt_Temperatur)
+                Dim sn As String = CStr(SN_High * 65536 + Parameter_Value)
                 Log_SnFw_Str = "SN " + sn + ", FW " + fw
                 Me.Text = "QuavoLio " + Form_Name + "   (" + Log_SnFw_Str + ") " + Log_Time_Str
                 Liesparameter(Actuator_Type, 2)
@@ -198,7 +198,7 @@ Partial Public Class Erweiterte_Diagnose_Form
     End Sub
     Private Sub Button_cancel_Log_Click(sender As Object, e As EventArgs) Handles Button_cancel_Log.Click
             ' read_Time_Log checks this flag after each frame.
-            Read_Log_Canncle_Flag = 1
+            Read_Log_Cancel_Flag = 1
     End Sub
     Private Sub Change_Settings()
             Dim P_High As Byte = &H62
@@ -262,7 +262,7 @@ Partial Public Class Erweiterte_Diagnose_Form
 
     Private Sub Set_Time_Log_Memory_usage()
             Dim width As Integer
-            Dim RectangeleBrush As New SolidBrush(Color.FromArgb(6, 176, 37))
+            Dim RectangleBrush As New SolidBrush(Color.FromArgb(6, 176, 37))
             ' Refresh erases the previous fill. The fill drawn through CreateGraphics does not
             ' persist and disappears on the next repaint.
             ProgressBar_Time_Log_Memory.Refresh()
@@ -279,16 +279,16 @@ Partial Public Class Erweiterte_Diagnose_Form
             ' The fill is inset 1 pixel so it stays inside the bar's border.
             Using Bar_Graphics As Graphics = ProgressBar_Time_Log_Memory.CreateGraphics()
                 Bar_Graphics.FillRectangle(
-        RectangeleBrush, 1, 1, width, ProgressBar_Time_Log_Memory.Height - 2)
+        RectangleBrush, 1, 1, width, ProgressBar_Time_Log_Memory.Height - 2)
             End Using
-            RectangeleBrush.Dispose()
+            RectangleBrush.Dispose()
     End Sub
 
         Private Sub read_Time_Log()
-            Dim Index As UInt32
-            Dim Daten0 As UInt32
             Dim Daten1 As UInt32
+            Dim Daten0 As UInt32
             Dim Daten2 As UInt32
+            Dim Daten3 As UInt32
             Dim k As Long
             Dim Address As Integer
             Dim Daten As UInt32
@@ -301,29 +301,29 @@ Partial Public Class Erweiterte_Diagnose_Form
                 RalreRix_Com_Flag = True
                 Read_Time_Log_Flag = 1
                 Time_Log_Tick.Enabled = False
-                Read_Log_Canncle_Flag = 0
+                Read_Log_Cancel_Flag = 0
                 Time_Log_Array_Size = 2
                 read_DRADEREX_Info()
                 Liesparameter(Time_Log_Limit_up, 9)
                 Liesparameter(Time_Log_Limit_down, 10)
                 Try
-                    Lies_Diagnose(&H61, Daten0, Index, Daten1, Daten2, 10, 0) '10
+                    Lies_Diagnose(&H61, Daten0, Daten1, Daten2, Daten3, 10, 0) '10
                     ' Each parameter arrives as four bytes, most significant first. Example: bytes
                     ' 0, 0, 1, 44 give 300. The UInt32 operands keep the shifts unsigned.
-                    Diagnose_Time_Base = Daten0 << 24 Or Index << 16 Or Daten1 << 8 Or Daten2
+                    Diagnose_Time_Base = Daten0 << 24 Or Daten1 << 16 Or Daten2 << 8 Or Daten3
                     ' Device values are 1-based and the list is 0-based. A value outside the list
                     ' throws here, and the Catch sends it to the error path.
                     ComboBox_Sample_Rate.SelectedIndex = Diagnose_Time_Base - 1
-                    Lies_Diagnose(&H61, Daten0, Index, Daten1, Daten2, 11, 0)  '11
-                    Diagnose_Time_Index = Daten0 << 24 Or Index << 16 Or Daten1 << 8 Or Daten2
-                    Lies_Diagnose(&H61, Daten0, Index, Daten1, Daten2, 12, 0)  '12
-                    Time_Log_compressed_Size = Daten0 << 24 Or Index << 16 Or Daten1 << 8 Or Daten2
-                    Lies_Diagnose(&H61, Daten0, Index, Daten1, Daten2, 13, 0)  '13
-                    Time_Log_Memory_Size = Daten0 << 24 Or Index << 16 Or Daten1 << 8 Or Daten2
-                    Lies_Diagnose(&H61, Daten0, Index, Daten1, Daten2, 14, 0)  '14
-                    Diagnose_current_Time = Daten0 << 24 Or Index << 16 Or Daten1 << 8 Or Daten2
-                    Lies_Diagnose(&H61, Daten0, Index, Daten1, Daten2, 15, 0)  '15
-                    Diagnose_Threshold = Daten0 << 24 Or Index << 16 Or Daten1 << 8 Or Daten2
+                    Lies_Diagnose(&H61, Daten0, Daten1, Daten2, Daten3, 11, 0)  '11
+                    Diagnose_Time_Index = Daten0 << 24 Or Daten1 << 16 Or Daten2 << 8 Or Daten3
+                    Lies_Diagnose(&H61, Daten0, Daten1, Daten2, Daten3, 12, 0)  '12
+                    Time_Log_compressed_Size = Daten0 << 24 Or Daten1 << 16 Or Daten2 << 8 Or Daten3
+                    Lies_Diagnose(&H61, Daten0, Daten1, Daten2, Daten3, 13, 0)  '13
+                    Time_Log_Memory_Size = Daten0 << 24 Or Daten1 << 16 Or Daten2 << 8 Or Daten3
+                    Lies_Diagnose(&H61, Daten0, Daten1, Daten2, Daten3, 14, 0)  '14
+                    Diagnose_current_Time = Daten0 << 24 Or Daten1 << 16 Or Daten2 << 8 Or Daten3
+                    Lies_Diagnose(&H61, Daten0, Daten1, Daten2, Daten3, 15, 0)  '15
+                    Diagnose_Threshold = Daten0 << 24 Or Daten1 << 16 Or Daten2 << 8 Or Daten3
                     ComboBox_Threshold.SelectedIndex = Diagnose_Threshold - 1
                     If Debug.Visible Then
                         Debug.TextBox_Debug.Text = Debug.TextBox_Debug.Text & "--- Time Log ---" & vbCrLf
@@ -366,10 +366,10 @@ Partial Public Class Erweiterte_Diagnose_Form
                 Decompressed_Array_Size = 0
                 Same_Frames = 0
                 For k = 0 To Time_Log_compressed_Size - 1
-                    Index = 0
-                    Daten0 = 0
                     Daten1 = 0
+                    Daten0 = 0
                     Daten2 = 0
+                    Daten3 = 0
                     ' Frames are read newest first, walking backwards from Diagnose_Time_Index
                     ' through the ring buffer. Example: index 3, size 10, k = 5 gives -2, which
                     ' wraps to 8.
@@ -377,14 +377,14 @@ Partial Public Class Erweiterte_Diagnose_Form
                     If (Address < 0) Then Address = Address + Time_Log_compressed_Size
                     If (Address > Time_Log_compressed_Size) Then Address = Address - Time_Log_compressed_Size
 
-                    Lies_Diagnose(&H63, Daten0, Index, Daten1, Daten2, Address, 0)
+                    Lies_Diagnose(&H63, Daten0, Daten1, Daten2, Daten3, Address, 0)
                     ' Cancel is checked after every frame. A cancelled read takes the error path
                     ' without decompressing.
-                    If Read_Log_Canncle_Flag = 1 Then
+                    If Read_Log_Cancel_Flag = 1 Then
                         GoTo Error2
                     End If
 
-                    Daten = Daten0 << 24 Or Index << 16 Or Daten1 << 8 Or Daten2
+                    Daten = Daten0 << 24 Or Daten1 << 16 Or Daten2 << 8 Or Daten3
                     Time_Log_compressed_Array(k) = Daten
                     ' Run words add (word >> 2) samples and plain words add one. This total sizes
                     ' Time_Log_Array before decompressing. Same_Frames counts every frame and ends

@@ -173,11 +173,11 @@ Partial Public Class Erweiterte_Diagnose_Form
         Static Time_Log_Event_Store As Long
         Static Event_Log_Flag As Integer
         Static Time_Log_Mouse_Left_Button_Flag As Integer
-        Static Time_Log_Mouse_Left_Button_Coorinates As Integer
+        Static Time_Log_Mouse_Left_Button_Coordinates As Integer
         Static Time_Log_Mouse_Right_Button_Flag As Integer
-        Static Time_Log_Mouse_Right_Button_Coorinates_X As Integer
-        Static Time_Log_Mouse_Right_Button_Coorinates_Y As Integer
-        Dim Time_Log_Mouse_Left_Button_Coorinates_New As Integer
+        Static Time_Log_Mouse_Right_Button_Coordinates_X As Integer
+        Static Time_Log_Mouse_Right_Button_Coordinates_Y As Integer
+        Dim Time_Log_Mouse_Left_Button_Coordinates_New As Integer
         Dim TempTlz As Single = Time_Log_Zoom
         Dim ZXP As Long             'global zoom point
         Dim Time_Log_Zoom_ScrollPos As Long
@@ -232,7 +232,7 @@ Partial Public Class Erweiterte_Diagnose_Form
 
             Time_Log_ScrollBar.Value = Time_Log_Zoom_ScrollPos
             Time_Log_Mouse_Left_Button_Flag = 0
-            Time_Log_Mouse_Left_Button_Coorinates_New = 0
+            Time_Log_Mouse_Left_Button_Coordinates_New = 0
             Time_Log_Mouse_Right_Button_Flag = 0
             StatZoom = TempTlz
 
@@ -245,7 +245,7 @@ Partial Public Class Erweiterte_Diagnose_Form
             ' A drag starts only when scrolling is possible, the press is inside the plot area and
             ' no drag is already running. It cancels an open time measurement.
             If Time_Log_ScrollBar.Enabled = True And MouseButtons = Windows.Forms.MouseButtons.Left And XP_Mouse > Xa And XP_Mouse < Xe And YP_Mouse > Ya And YP_Mouse < Ye And Time_Log_Mouse_Left_Button_Flag = 0 Then
-                Time_Log_Mouse_Left_Button_Coorinates = XP_Mouse
+                Time_Log_Mouse_Left_Button_Coordinates = XP_Mouse
                 Time_Log_Mouse_Left_Button_Flag = 1
                 Time_Log_Mouse_Right_Button_Flag = 0
             End If
@@ -253,29 +253,29 @@ Partial Public Class Erweiterte_Diagnose_Form
             If Time_Log_Mouse_Left_Button_Flag = 1 Then
                 ' While dragging, the offset is added into ZXP so the chart follows the mouse
                 ' without moving the scroll bar.
-                Time_Log_Mouse_Left_Button_Coorinates_New = XP_Mouse - Time_Log_Mouse_Left_Button_Coorinates
+                Time_Log_Mouse_Left_Button_Coordinates_New = XP_Mouse - Time_Log_Mouse_Left_Button_Coordinates
             End If
 
             ' On release the drag offset is committed into the scroll value, clamped to
             ' 0..Maximum. Example: Value 500 dragged 120 px right becomes 380.
             If MouseButtons = Windows.Forms.MouseButtons.None And Time_Log_Mouse_Left_Button_Flag = 1 Then
-                If Time_Log_ScrollBar.Value - Time_Log_Mouse_Left_Button_Coorinates_New < 0 Then
+                If Time_Log_ScrollBar.Value - Time_Log_Mouse_Left_Button_Coordinates_New < 0 Then
                     Time_Log_ScrollBar.Value = 0
-                ElseIf Time_Log_ScrollBar.Value - Time_Log_Mouse_Left_Button_Coorinates_New > Time_Log_ScrollBar.Maximum Then
+                ElseIf Time_Log_ScrollBar.Value - Time_Log_Mouse_Left_Button_Coordinates_New > Time_Log_ScrollBar.Maximum Then
                     Time_Log_ScrollBar.Value = Time_Log_ScrollBar.Maximum
                 Else
-                    Time_Log_ScrollBar.Value = Time_Log_ScrollBar.Value - Time_Log_Mouse_Left_Button_Coorinates_New
+                    Time_Log_ScrollBar.Value = Time_Log_ScrollBar.Value - Time_Log_Mouse_Left_Button_Coordinates_New
                 End If
                 Time_Log_Mouse_Left_Button_Flag = 0
-                Time_Log_Mouse_Left_Button_Coorinates_New = 0
+                Time_Log_Mouse_Left_Button_Coordinates_New = 0
 
             End If
 
             ' The right-button press point is the anchor of the time measurement and is kept until
             ' the button is released.
             If MouseButtons = Windows.Forms.MouseButtons.Right And XP_Mouse > Xa And XP_Mouse < Xe And YP_Mouse > Ya And YP_Mouse < Ye And Time_Log_Mouse_Right_Button_Flag = 0 Then
-                Time_Log_Mouse_Right_Button_Coorinates_X = XP_Mouse
-                Time_Log_Mouse_Right_Button_Coorinates_Y = YP_Mouse
+                Time_Log_Mouse_Right_Button_Coordinates_X = XP_Mouse
+                Time_Log_Mouse_Right_Button_Coordinates_Y = YP_Mouse
                 Time_Log_Mouse_Right_Button_Flag = 1
             End If
 
@@ -285,7 +285,7 @@ Partial Public Class Erweiterte_Diagnose_Form
 
         Else
             Time_Log_Mouse_Left_Button_Flag = 0
-            Time_Log_Mouse_Left_Button_Coorinates_New = 0
+            Time_Log_Mouse_Left_Button_Coordinates_New = 0
             Time_Log_Mouse_Right_Button_Flag = 0
         End If
 
@@ -296,7 +296,7 @@ Partial Public Class Erweiterte_Diagnose_Form
             Time_Log_ScrollBar.Value = Time_Log_ScrollBar.Maximum
 
             Time_Log_Mouse_Left_Button_Flag = 0
-            Time_Log_Mouse_Left_Button_Coorinates_New = 0
+            Time_Log_Mouse_Left_Button_Coordinates_New = 0
             Time_Log_Mouse_Right_Button_Flag = 0
         End If
 
@@ -334,7 +334,7 @@ Partial Public Class Erweiterte_Diagnose_Form
         End If
         '#End Region
 
-        ZXP = Time_Log_ScrollBar.Maximum - Time_Log_ScrollBar.Value + Time_Log_Mouse_Left_Button_Coorinates_New - XH    'global zoom point
+        ZXP = Time_Log_ScrollBar.Maximum - Time_Log_ScrollBar.Value + Time_Log_Mouse_Left_Button_Coordinates_New - XH    'global zoom point
 
         '#Region "Start plotting backgrond graph"
         e.Graphics.FillRectangle(Brush_Background, Xa, Ya, Xe - Xa, Ye - Ya)    'draw background
@@ -668,20 +668,20 @@ Partial Public Class Erweiterte_Diagnose_Form
 
             If Time_Log_Mouse_Right_Button_Flag = 1 Then   'mouse right button was pressed store new time 1
 
-                e.Graphics.DrawLine(Pen_Time_Measure, Time_Log_Mouse_Right_Button_Coorinates_X, Ya + 1, Time_Log_Mouse_Right_Button_Coorinates_X, Ye - 1)
+                e.Graphics.DrawLine(Pen_Time_Measure, Time_Log_Mouse_Right_Button_Coordinates_X, Ya + 1, Time_Log_Mouse_Right_Button_Coordinates_X, Ye - 1)
                 e.Graphics.DrawLine(Pen_Time_Measure, XP_Mouse, Ya + 1, XP_Mouse, Ye - 1)
 
-                e.Graphics.DrawLine(Pen_Time_Measure_dash, Time_Log_Mouse_Right_Button_Coorinates_X, YP_Mouse, XP_Mouse, YP_Mouse)
+                e.Graphics.DrawLine(Pen_Time_Measure_dash, Time_Log_Mouse_Right_Button_Coordinates_X, YP_Mouse, XP_Mouse, YP_Mouse)
 
-                If Time_Log_Mouse_Right_Button_Coorinates_X > XP_Mouse Then 'time difference line
+                If Time_Log_Mouse_Right_Button_Coordinates_X > XP_Mouse Then 'time difference line
                     ErrorMarkerDivX = -8
                 Else
                     ErrorMarkerDivX = 8
                 End If
 
-                PolygonPoints(0) = New Drawing.Point(Time_Log_Mouse_Right_Button_Coorinates_X, YP_Mouse)
-                PolygonPoints(1) = New Drawing.Point(Time_Log_Mouse_Right_Button_Coorinates_X - ErrorMarkerDivX, YP_Mouse - 5)
-                PolygonPoints(2) = New Drawing.Point(Time_Log_Mouse_Right_Button_Coorinates_X - ErrorMarkerDivX, YP_Mouse + 5)
+                PolygonPoints(0) = New Drawing.Point(Time_Log_Mouse_Right_Button_Coordinates_X, YP_Mouse)
+                PolygonPoints(1) = New Drawing.Point(Time_Log_Mouse_Right_Button_Coordinates_X - ErrorMarkerDivX, YP_Mouse - 5)
+                PolygonPoints(2) = New Drawing.Point(Time_Log_Mouse_Right_Button_Coordinates_X - ErrorMarkerDivX, YP_Mouse + 5)
                 e.Graphics.FillPolygon(Brushes_Time2, PolygonPoints)
 
                 PolygonPoints(0) = New Drawing.Point(XP_Mouse, YP_Mouse)
@@ -691,7 +691,7 @@ Partial Public Class Erweiterte_Diagnose_Form
 
                 ' Pixel distance converted back to time. Example: 80 px at TB 10 and zoom 8 gives
                 ' 100.
-                RT = (Time_Log_Mouse_Right_Button_Coorinates_X - XP_Mouse) * TB / TempTlz 'Calculate time difference
+                RT = (Time_Log_Mouse_Right_Button_Coordinates_X - XP_Mouse) * TB / TempTlz 'Calculate time difference
                 If RT < 0 Then RT = RT * -1
 
                 ' 25 px taller than the plain box to hold the time measurement rows.

@@ -243,8 +243,8 @@ Partial Public Class Erweiterte_Diagnose_Form
 
     Private Sub Form_Load(sender As Object, e As EventArgs) Handles MyBase.Load
 
-        Dim Test_Name As String = Process.GetCurrentProcess.MainModule.FileName
-        Dim Test_Value As Integer = 0
+        Dim Own_File_Name As String = Process.GetCurrentProcess.MainModule.FileName
+        Dim Copy_Count As Integer = 0
 
         ' This lets the form see keys such as F5 while a child control has focus.
         KeyPreview = True
@@ -266,14 +266,14 @@ Partial Public Class Erweiterte_Diagnose_Form
                 ' The own process has the same file name, so it is counted too. A count above 1
                 ' therefore means a second copy is running. Processes whose MainModule cannot be
                 ' read throw, and the Catch skips them.
-                If p.MainModule.FileName = Test_Name Then
-                    Test_Value = Test_Value + 1
+                If p.MainModule.FileName = Own_File_Name Then
+                    Copy_Count = Copy_Count + 1
                 End If
             Catch
             End Try
         Next
 
-        If Test_Value > 1 Then
+        If Copy_Count > 1 Then
             ' OK continues as a second instance, and Cancel closes this one.
             If MessageBox.Show(Msg_App_Count, "QuavoLio " & Form_Name, MessageBoxButtons.OKCancel, MessageBoxIcon.Information) = Windows.Forms.DialogResult.OK Then
 
@@ -747,17 +747,17 @@ Partial Public Class Erweiterte_Diagnose_Form
             ' only sent after reads were attempted.
             Read_Entire_Log_Flag = 1
             read_Histogramm()
-            ' A read that sets Read_Log_Canncle_Flag to 1 skips the remaining logs.
-            If Read_Log_Canncle_Flag <> 1 Then
+            ' A read that sets Read_Log_Cancel_Flag to 1 skips the remaining logs.
+            If Read_Log_Cancel_Flag <> 1 Then
                 read_Time_Log()
-                If Read_Log_Canncle_Flag <> 1 Then
+                If Read_Log_Cancel_Flag <> 1 Then
                     read_Event_Log()
                 End If
             End If
         End If
 
         ' The cancel flag is cleared on every exit, so the next read starts uncancelled.
-        Read_Log_Canncle_Flag = 0
+        Read_Log_Cancel_Flag = 0
 
         If Read_Entire_Log_Flag = 1 Then ' Power ON am Schluss setzen, wenn vorher Read_Entire wurde, ansonsten gibt es bei Power ON ein ERROR
             Lies_Diagnose(98, 0, 0, 0, 0, 0, 1)

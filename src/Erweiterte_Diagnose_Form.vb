@@ -66,7 +66,7 @@ Partial Public Class Erweiterte_Diagnose_Form
     ''' default Time_Log_Zoom.
     ''' </summary>
     Private Time_Log_Zoom_Lut() As Single = {2 ^ -6, 2 ^ -5, 2 ^ -4, 2 ^ -3, 2 ^ -2, 2 ^ -1, 1, 2, 4, 8, 16, 32, 64, 128}
-    Private Read_Log_Canncle_Flag As Byte = 0
+    Private Read_Log_Cancel_Flag As Byte = 0
     ''' <summary>
     ''' One row of 11 columns, indices 0 to 10, the same bound as Time_Log_Text, Time_Log_Scale and
     ''' Time_Log_Offset.
