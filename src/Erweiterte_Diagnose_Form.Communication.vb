@@ -1,14 +1,10 @@
 Option Explicit On
 Imports Microsoft.Win32
-Imports System.Threading
 Imports System.Globalization
 Imports System.Drawing.Drawing2D
-Imports Microsoft.VisualBasic.FileIO
 
 Partial Public Class Erweiterte_Diagnose_Form
     Inherits System.Windows.Forms.Form
-
-    'Wird vom Windows Form-Designer benötigt.
 
     Private Sub Histogramm_draw(ByVal sender As Object, ByVal e As System.Windows.Forms.PaintEventArgs) Handles Histogramm_PictureBox.Paint
 
@@ -539,10 +535,8 @@ Partial Public Class Erweiterte_Diagnose_Form
         End If
     End Sub
     Sub ClearRS232ReceiveBuffer()
-        Dim i As Integer
-        Dim Empfangsstring As String
         If MSComm1.IsOpen AndAlso MSComm1.BytesToRead > 0 Then
-            Empfangsstring = MSComm1.ReadExisting()
+            MSComm1.ReadExisting()
         End If
     End Sub
     ''' <summary>

@@ -1,15 +1,6 @@
 Partial Public Class Erweiterte_Diagnose_Form
     Inherits System.Windows.Forms.Form
 
-    '=== Read Log ===
-
-    '--- Time Log ---
-    '--- Event Log ---
-
-    '--- Histogramm ---
-
-    '=== Message ===
-
     Private Sub Time_Log_Tick_Tick(sender As Object, e As EventArgs) Handles Time_Log_Tick.Tick
         ' The timer is one-shot, so each enable triggers exactly one repaint, which is counted for
         ' the FPS label.
@@ -74,7 +65,7 @@ Partial Public Class Erweiterte_Diagnose_Form
     End Sub
 
     Private Sub Button_read_Event_Log_Click(sender As Object, e As EventArgs) Handles Button_read_Event_Log.Click
-        If open_Com() = False Then
+        If open_Com() = 0 Then
             MsgBox(Com_Port & " " & Msg_Text(0), MsgBoxStyle.Exclamation)
         Else
             read_Event_Log()
@@ -83,7 +74,7 @@ Partial Public Class Erweiterte_Diagnose_Form
     End Sub
 
     Private Sub Button_clear_Event_log_Click(sender As Object, e As EventArgs) Handles Button_clear_Event_log.Click
-        If open_Com() = False Then
+        If open_Com() = 0 Then
             MsgBox(Com_Port & " " & Msg_Text(0), MsgBoxStyle.Exclamation)
         Else
             Clear_Event_Log()
@@ -326,10 +317,7 @@ Partial Public Class Erweiterte_Diagnose_Form
     End Sub
 
     Private Sub DataGrid_Event_Log_CellClick(sender As Object, e As DataGridViewCellEventArgs) Handles DataGrid_Event_Log.CellClick
-        Dim i As Integer
-
         If DataGrid_Event_Log.Rows.Count > 0 Then
-            i = DataGrid_Event_Log.Rows.Count - DataGrid_Event_Log.CurrentRow.Index - 1
             ' Column 9 holds the raw time, or -1 for rows without one. The jump flag hands this
             ' time to the time log.
             Time_Log_Jump_Time = DataGrid_Event_Log.Rows.Item(DataGrid_Event_Log.CurrentRow.Index).Cells.Item(9).Value
@@ -349,7 +337,6 @@ Partial Public Class Erweiterte_Diagnose_Form
                     Cell.ToolTipText = "error count = " & Error_Codes_Count(i) & "/" & CStr(Error_Count_Total)
                 End If
             Next
-            Cell = Nothing
         End If
     End Sub
 
@@ -375,7 +362,7 @@ Partial Public Class Erweiterte_Diagnose_Form
     End Sub
 
     Private Sub Button_read_Histogramm_Click(sender As Object, e As EventArgs) Handles Button_read_Histogramm.Click
-        If open_Com() = False Then
+        If open_Com() = 0 Then
             MsgBox(Com_Port & " " & Msg_Text(0), MsgBoxStyle.Exclamation)
         Else
             read_Histogramm()
@@ -384,7 +371,7 @@ Partial Public Class Erweiterte_Diagnose_Form
     End Sub
 
     Private Sub Button_clear_Histogramm_Click(sender As Object, e As EventArgs) Handles Button_clear_Histogramm.Click
-        If open_Com() = False Then
+        If open_Com() = 0 Then
             MsgBox(Com_Port & " " & Msg_Text(0), MsgBoxStyle.Exclamation)
         Else
             Clear_Histogramm()
@@ -464,7 +451,7 @@ Partial Public Class Erweiterte_Diagnose_Form
                     ' The counters are cleared on the device and locally only on OK.
                     Lies_Diagnose(&H62, &H0, &H0, &H0, &H0, 0, 21) 'b
 
-                    Dim k As Decimal
+                    Dim k As Long
                     For k = 0 To Counter_Array_Size - 1
                         Counter_Array(k) = 0
                     Next k

@@ -17,16 +17,13 @@ Partial Public Class Erweiterte_Diagnose_Form
         Exit Sub
 DB_Err_0:
 
-        MsgBox(Com_Port & " " & Msg_Text(0), MsgBoxStyle.Exclamation Or 0, Nothing)
+        MsgBox(Com_Port & " " & Msg_Text(0), MsgBoxStyle.Exclamation)
 
     End Sub
 
 
     Private Function Create_CSV_Label(ByVal text As String) As ToolStripLabel
-        Dim ml As New ToolStripLabel(text)
-
-        Return ml
-
+        Return New ToolStripLabel(text)
     End Function
 
     ''' <summary>
@@ -55,13 +52,6 @@ DB_Err_0:
 
     Private Sub Init_Memory()
 
-        Dim CMD_byte As Byte
-        Dim address_byte As Byte
-        Dim data_byte As Byte
-        Dim CS_byte As Byte
-        Dim lock_byte As Byte
-        Dim amount_byte As Byte
-
         If MSComm1.IsOpen = False Then
             Exit Sub
         End If
@@ -72,28 +62,10 @@ DB_Err_0:
         ' Device memory is only touched after the user confirms the warning.
         If DialogResult.OK = MessageBox.Show(Msg_Text(3), "QuavoLio " & Form_Name, MessageBoxButtons.OKCancel, MessageBoxIcon.Warning) Then
 
-            CMD_byte = &H62
-            address_byte = &H0
-            data_byte = &H0
-            CS_byte = &H0
-            lock_byte = &H0
-            amount_byte = 2
-
             ' Two 0x62 commands are sent in this order, first with amount 2 and then with amount
             ' 0xFF.
-            Lies_Diagnose(CMD_byte, address_byte, data_byte, CS_byte, lock_byte, 0, amount_byte)
-
-            ' --------------------------------------------------
-            CMD_byte = &H62
-            address_byte = &H0
-            data_byte = &H0
-            CS_byte = &H0
-            lock_byte = &H0
-            amount_byte = &HFF
-
-            Lies_Diagnose(CMD_byte, address_byte, data_byte, CS_byte, lock_byte, 0, amount_byte)
-
-            ' --------------------------------------------------
+            Lies_Diagnose(&H62, 0, 0, 0, 0, 0, 2)
+            Lies_Diagnose(&H62, 0, 0, 0, 0, 0, &HFF)
 
             Delay(5)
             read_entire_Log()
@@ -226,7 +198,7 @@ DB_Err_0:
                 CSV_File.WriteLine(Counter_Array_Name(8) & Sep_Str & CStr(Counter_Array_Perc) & "%" & Sep_Str)
             Finally
                 If CSV_File IsNot Nothing Then
-                    CType(CSV_File, IDisposable).Dispose()
+                    CSV_File.Dispose()
                 End If
             End Try
 
@@ -289,7 +261,7 @@ DB_Err_0:
                     Next
                 Finally
                     If CSV_File IsNot Nothing Then
-                        CType(CSV_File, IDisposable).Dispose()
+                        CSV_File.Dispose()
                     End If
                 End Try
 
@@ -357,25 +329,16 @@ DB_Err_0:
     ''' written as 12 34 56 78. Read_bin must use the same byte order.
     ''' </summary>
     Private Sub Write_bin(stream As IO.FileStream, value As UInteger)
-        Dim value_full As Byte = (value And &HFF000000) >> 24
-        Dim value_high As Byte = (value And &HFF0000) >> 16
-        Dim value_low As Byte = (value And &HFF00) >> 8
-        Dim value_full_low As Byte = value And &HFF
-
-        stream.WriteByte(CInt(value_full))
-        stream.WriteByte(CInt(value_high))
-        stream.WriteByte(CInt(value_low))
-        stream.WriteByte(CInt(value_full_low))
+        stream.WriteByte((value And &HFF000000) >> 24)
+        stream.WriteByte((value And &HFF0000) >> 16)
+        stream.WriteByte((value And &HFF00) >> 8)
+        stream.WriteByte(value And &HFF)
 
     End Sub
 
-    Private Function Read_bin(stream As IO.FileStream)
-        Dim value As UInteger
-
+    Private Function Read_bin(stream As IO.FileStream) As UInteger
         ' Rebuilds the value from four bytes, most significant first, to mirror Write_bin.
-        value = CUInt((stream.ReadByte() << 24 Or stream.ReadByte() << 16 Or stream.ReadByte() << 8 Or stream.ReadByte()) And &HFFFFFFFF&)
-
-        Return value
+        Return CUInt((stream.ReadByte() << 24 Or stream.ReadByte() << 16 Or stream.ReadByte() << 8 Or stream.ReadByte()) And &HFFFFFFFF&)
 
     End Function
 
@@ -395,7 +358,7 @@ DB_Err_0:
         ' Text header, for example "QuavoLio;V1.0;<sn,fw>;<time>;>>". The reader splits on ";" and
         ' stops at the first two consecutive ">" characters. The serial/firmware and time strings
         ' must therefore contain neither ";" nor ">>".
-        LogFileFilter = "QuavoLio;" & Log_Version & ";" & Log_SnFw_Str & ";" & Log_Time_Str & ";" & Chr(62) & Chr(62)
+        LogFileFilter = "QuavoLio;" & Log_Version & ";" & Log_SnFw_Str & ";" & Log_Time_Str & ";>>"
 
         ' get the log file CRC32
         Dim SaveFileDialog_LOG As New SaveFileDialog()
@@ -639,7 +602,7 @@ open_Err_Log_File_CRC32:
         fs.Close()
         clear_Logs()
 
-        MsgBox(Msg_Text(1), MsgBoxStyle.Critical Or 0, Nothing)
+        MsgBox(Msg_Text(1), MsgBoxStyle.Critical)
 
         Exit Sub
 
@@ -648,7 +611,7 @@ open_Err_Log_File:
         fs.Close()
         clear_Logs()
 
-        MsgBox(Msg_Text(2), MsgBoxStyle.Critical Or 0, Nothing)
+        MsgBox(Msg_Text(2), MsgBoxStyle.Critical)
 
         Exit Sub
     End Sub
@@ -717,10 +680,5 @@ open_Err_Log_File:
 
     End Sub
 
-
-#Region "Component Designer generated code"
-
-
-#End Region
 
 End Class

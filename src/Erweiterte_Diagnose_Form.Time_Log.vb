@@ -1,7 +1,3 @@
-Imports System.IO.Ports
-Imports System.Windows.Forms.ComboBox
-Imports System.Windows.Forms.CheckedListBox
-
 Partial Public Class Erweiterte_Diagnose_Form
     Inherits Form
 
@@ -201,12 +197,6 @@ Partial Public Class Erweiterte_Diagnose_Form
             Read_Log_Cancel_Flag = 1
     End Sub
     Private Sub Change_Settings()
-            Dim P_High As Byte = &H62
-            Dim P_Med As Byte = 0
-            Dim P_Low As Byte = 0
-            Dim P_Ver As Byte = 0
-            Dim P_Sub As Byte = 0
-
         If (MSComm1.IsOpen) Then
                 ' The flag marks the exchange in progress and is reset whether or not the user
                 ' confirms.
@@ -218,15 +208,8 @@ Partial Public Class Erweiterte_Diagnose_Form
                     If Diagnose_Time_Base <= 0 Then Diagnose_Time_Base = 1
                     Diagnose_Threshold = ComboBox_Threshold.SelectedIndex + 1
                     If Diagnose_Threshold <= 0 Then Diagnose_Threshold = 1
-                    Lies_Diagnose(P_High, P_Med, P_Low, P_Ver, P_Sub, Diagnose_Time_Base, 4)
-                    ' The second call lists the locals in reverse order, so they are reassigned to
-                    ' put &H62 first again with the rest zero.
-                    P_Sub = &H62
-                    P_Ver = 0
-                    P_Low = 0
-                    P_Med = 0
-                    P_High = 0
-                    Lies_Diagnose(P_Sub, P_Ver, P_Low, P_Med, P_High, Diagnose_Threshold, 5)
+                    Lies_Diagnose(&H62, 0, 0, 0, 0, Diagnose_Time_Base, 4)
+                    Lies_Diagnose(&H62, 0, 0, 0, 0, Diagnose_Threshold, 5)
                     ' A settings change ends with a log clear, which asks for its own
                     ' confirmation. Cancelling it keeps the old log.
                     Clear_Time_Log()
@@ -236,17 +219,11 @@ Partial Public Class Erweiterte_Diagnose_Form
     End Sub
 
     Private Sub Clear_Time_Log()
-            Dim P_High As Byte = &H62
-            Dim P_Med As Byte = 0
-            Dim P_Low As Byte = 0
-            Dim P_Ver As Byte = 0
-            Dim P_Sub As Byte = 0
-
 
             If (MSComm1.IsOpen) Then
                 RalreRix_Com_Flag = True
                 If MessageBox.Show(Msg_Text(6), "QuavoLio " + Form_Name, MessageBoxButtons.OKCancel, MessageBoxIcon.Question) = DialogResult.OK Then
-                    Lies_Diagnose(P_High, P_Med, P_Low, P_Ver, P_Sub, 0, 3)
+                    Lies_Diagnose(&H62, 0, 0, 0, 0, 0, 3)
                     ' Resets to the same empty state read_Time_Log starts from. Zero memory size
                     ' makes the memory display show 0%.
                     ReDimInt(Time_Log_Array, 0, 10)

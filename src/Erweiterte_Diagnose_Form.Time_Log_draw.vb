@@ -1,8 +1,5 @@
 Option Explicit On
 Option Infer Off
-Imports System.Math
-Imports System.IO
-Imports System.Runtime.InteropServices
 Imports System.Drawing.Drawing2D
 
 Partial Public Class Erweiterte_Diagnose_Form

@@ -677,10 +677,7 @@ Partial Public Class Erweiterte_Diagnose_Form
     End Sub
 
     Private Function Create_Settings_Item(ByVal text As String, Optional name As String = "") As ToolStripMenuItem
-
-        Dim MyAppEvent As New EventHandler(AddressOf Settings_Menu_Click)
-        Dim aSettingsItem As New ToolStripMenuItem(text, Nothing, MyAppEvent, name)
-        Return aSettingsItem
+        Return New ToolStripMenuItem(text, Nothing, AddressOf Settings_Menu_Click, name)
     End Function
 
     Private Sub Create_Settings_SubItem(ByVal owner As ToolStripMenuItem, ByVal item As ToolStripMenuItem)

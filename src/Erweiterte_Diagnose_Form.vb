@@ -1,4 +1,3 @@
-Imports System.ComponentModel
 <Global.Microsoft.VisualBasic.CompilerServices.DesignerGenerated()> _
 Partial Public Class Erweiterte_Diagnose_Form
     Inherits System.Windows.Forms.Form
@@ -47,7 +46,7 @@ Partial Public Class Erweiterte_Diagnose_Form
     'time_log varibales
     Private Time_Base_Str As String
     Private Time_Log_FPS As Integer = 0
-    Private Time_Log_ScrollBar As Object = New HScrollBar
+    Private Time_Log_ScrollBar As New HScrollBar
     Private Time_Log_Zoom As Single = 1.0
     Private Time_Log_Jump_Flag As Byte = 0
     Private Time_Log_Jump_Time As Long = 0
