@@ -513,6 +513,8 @@ DB_Err_0:
                 ' even when the load is later rejected.
                 Me.Text = "QuavoLio " & Form_Name & "   file: " & OpenFileDialog_Log.SafeFileName & " / QuavoLio (" & Log_SnFw_Str & ") " & Log_Time_Str
 
+                ' The checksum and the 13 header words must all be in the file.
+                If fs.Length - fs.Position < 14 * 4 Then GoTo open_Err_Log_File
                 log_file_CRC32_file = Read_bin(fs)
 
                 Actuator_Type = CInt(Read_bin(fs))
@@ -534,8 +536,9 @@ DB_Err_0:
                 Event_Log_Array_Size = CULng(Event_Log_compressed_Size)
 
                 ' Limits taken from the header are checked before any ReDim, so a damaged file
-                ' cannot request very large arrays.
-                If Counter_Array_Size > 41 Or Time_Log_compressed_Size > 1024 Or Event_Log_compressed_Size > 1024 Then
+                ' cannot request very large arrays, and a file cut short cannot be read past its end.
+                If Counter_Array_Size > 41 Or Time_Log_compressed_Size > 1024 Or Event_Log_compressed_Size > 1024 Or
+                   fs.Position + 4 * (Counter_Array_Size + Time_Log_compressed_Size + Event_Log_compressed_Size) + 2 > fs.Length Then
                     GoTo open_Err_Log_File
                 End If
 

@@ -59,6 +59,10 @@ Public Class FileTests
                  End Using
                  Assert.Equal({"Invalide Log file"}, Import(form, "t.log", data.Take(data.Length - 2).ToArray()))
                  Assert.Empty(Import(form, "f.log", System.Text.Encoding.ASCII.GetBytes("notes>>")))
+                 ' Files cut inside the header words and inside the time-log words.
+                 Dim counters As Integer = Array.IndexOf(data, CByte(62)) + 2 + 14 * 4
+                 Assert.Equal({"Invalide Log file"}, Import(form, "h.log", data.Take(counters - 30).ToArray()))
+                 Assert.Equal({"Invalide Log file"}, Import(form, "i.log", data.Take(counters + 40 * 4 + 30).ToArray()))
 
                  Assert.Empty(Import(form, "b.log", data))
                  Dim changed() As Byte = data.Clone()
@@ -68,7 +72,6 @@ Public Class FileTests
                  Assert.Equal(1, Get_(form, "Time_Log_Array").GetLength(0))
 
                  ' A file with five counters whose checksum fails.
-                 Dim counters As Integer = Array.IndexOf(data, CByte(62)) + 2 + 14 * 4
                  Dim few As List(Of Byte) = data.ToList()
                  few.RemoveRange(counters + 5 * 4, 35 * 4)
                  few(counters - 45) = 5
